@@ -1,0 +1,1346 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Net.Mail
+Imports System.Xml
+Imports System.Deployment.Application
+Imports WatTmdb.V3
+
+Module Subs
+
+
+    Public Sub openfile()
+        frmMovie.OpenFileDialog1.Filter = "Videos (*.m4v)|*.m4v"
+        If frmMovie.OpenFileDialog1.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+            fullfilename = frmMovie.OpenFileDialog1.FileName
+            filename = frmMovie.OpenFileDialog1.SafeFileName
+            If MediaType() = 1 Then
+                tagtvShow()
+            Else
+                tagmovie()
+            End If
+        End If
+    End Sub
+
+    Public Sub InstallUpdateSyncWithInfo()
+        Dim info As UpdateCheckInfo = Nothing
+
+        If (ApplicationDeployment.IsNetworkDeployed) Then
+            Dim ad As ApplicationDeployment = ApplicationDeployment.CurrentDeployment
+
+            Try
+                info = ad.CheckForDetailedUpdate()
+
+            Catch dde As DeploymentDownloadException
+                MessageBox.Show("The new version of the application cannot be downloaded at this time. " & Chr(10) & Chr(10) &
+                                  "Please check your network connection, or try again later. Error: " & dde.Message)
+                Return
+
+            Catch ioe As InvalidOperationException
+                MessageBox.Show("This application cannot be updated. It is likely not a ClickOnce application. Error: " & ioe.Message)
+                Return
+
+            End Try
+
+            If info.UpdateAvailable Then
+
+                Dim doUpdate As Boolean = True
+
+                If Not info.IsUpdateRequired Then
+                    Dim dr As DialogResult = MessageBox.Show("An update is available. Would you like to update the application now?", "Update Available", MessageBoxButtons.OKCancel)
+                    If Not (DialogResult.OK = dr) Then
+                        doUpdate = False
+                    End If
+                Else
+
+                End If
+
+                If doUpdate Then
+                    Try
+                        ad.Update()
+                        WriteLog("Application has been updated to version " & info.AvailableVersion.ToString & ". Restarting application.")
+                        System.Windows.Forms.Application.Restart()
+
+                    Catch dde As DeploymentDownloadException
+                        MessageBox.Show("Cannot install the latest version of the application. " &
+                        Chr(10) & Chr(10) & "Please check your network connection, or try again later.")
+
+                        Return
+                    End Try
+                End If
+            End If
+        End If
+    End Sub
+
+    Public Sub tagtvShow()
+
+        frmMovie.btnQuit.Enabled = False
+        frmMovie.btnRetry.Enabled = False
+        frmMovie.btnViewLog.Enabled = False
+        frmMovie.btnWriteTags.Enabled = False
+        frmMovie.btnForceSearch.Enabled = False
+        frmMovie.btnCancel.Enabled = True
+        frmMovie.btnCancel.Visible = True
+        frmMovie.ToolStrip1.Enabled = False
+
+        Dim season
+        Dim Episode
+
+        showname = filename
+        If Extension = ".mkv" Or Extension = ".avi" Or Extension = ".ts" Then
+            convertfirst = True
+            outputfile = Replace(fullfilename, Extension, ".m4v")
+        Else
+            outputfile = fullfilename
+        End If
+
+        showname = showname.Substring(0, Len(showname) - Len(Extension))
+        showname = UCase(showname)
+
+        Dim myXMLDoc As XmlDocument
+        Dim apikey, seriesname, seriesid, xmlurl, episodexml, firstaired, episodeid As Object
+        Dim seriesxml, genrexml, contentxml, networkxml, overviewxml As Object
+
+        myXMLDoc = New XmlDocument
+        apikey = "YOUR_TVDB_API_KEY" 'API Key from thetvdb.com
+
+        seriesxml = System.IO.Directory.GetParent(System.IO.Directory.GetParent(outputfile).ToString).ToString
+        frmMovie.Refresh()
+        genrexml = ""
+        Dim pattern As Regex = New Regex("(.*)(?:\.)[Ss]([0-9]*)[Ee]([0-9]*)")
+        Dim match As Match = pattern.Match(filename)
+        Dim show = CType(match.Groups(1).Value, String)
+
+        season = match.Groups(2).Value.ToString.TrimStart("0"c)
+        If season = "" Then season = "0"
+
+        Episode = match.Groups(3).Value.ToString.TrimStart("0"c)
+
+        show = Replace(show, ".and.", " ")
+        show = Replace(show, "&", "")
+        show = Replace(show, ".", " ")
+
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
+        parser = My.Computer.FileSystem.OpenTextFieldParser("C:\PROGRAMDATA\Convertag\nameresolve.txt")
+        Dim currentRow As String()
+        parser.TextFieldType = FileIO.FieldType.Delimited
+        parser.Delimiters = New String() {vbTab}
+        While Not parser.EndOfData
+            Try
+                currentRow = parser.ReadFields()
+
+                Dim BadName = ""
+                Dim GoodName = ""
+
+                For Each currentField As String In currentRow
+                    If BadName = "" Then
+                        BadName = currentField
+                    Else
+                        GoodName = currentField
+                    End If
+                Next
+
+                If InStr(UCase(show), BadName) Then
+                    show = Replace(UCase(show), BadName, GoodName)
+                End If
+            Catch ex As Exception
+
+            End Try
+
+        End While
+
+        If File.Exists(seriesxml & "\tvshow.nfo") Then
+            WriteLog((seriesxml & "\tvhsow.nfo file found"))
+            myXMLDoc.Load(seriesxml & "\tvshow.nfo")
+            seriesID = myXMLDoc.GetElementsByTagName("id").Item(0).InnerText
+            WriteLog("Series ID: " & seriesID)
+        Else
+            WriteLog((seriesxml & "\tvhsow.nfo file found"))
+            myXMLDoc.Load("http://www.thetvdb.com/api/GetSeries.php?seriesname=" & show)
+            seriesID = myXMLDoc.GetElementsByTagName("seriesid").Item(0).InnerText
+            WriteLog("Series ID: " & seriesID)
+            If Err.Number Then
+
+                Dim myNodeList As XmlNodeList
+                myNodeList = myXMLDoc.SelectNodes("Series[SeriesName=" & show & "]")
+                Dim myNode As XmlNode
+
+                For Each myNode In myNodeList
+
+                    seriesID = myNode.SelectSingleNode("SeriesID").InnerText
+                Next
+            End If
+        End If
+
+        WriteLog("Http://www.thetvdb.com/api/" & "***" & "/series/" & seriesID & "/en.xml")
+        myXMLDoc.Load("Http://www.thetvdb.com/api/" & apikey & "/series/" & seriesID & "/en.xml")
+        Dim myNodeList3 As XmlNodeList
+        Dim myNode3 As XmlNode
+        myNodeList3 = myXMLDoc.SelectNodes("Data/Series")
+
+
+        For Each myNode3 In myNodeList3
+            genrexml = myNode3.SelectSingleNode("Genre").InnerText
+            contentxml = myNode3.SelectSingleNode("ContentRating").InnerText
+            networkxml = myNode3.SelectSingleNode("Network").InnerText
+            seriesname = myNode3.SelectSingleNode("SeriesName").InnerText
+            Actor = myNode3.SelectSingleNode("Actors").InnerText
+
+        Next
+
+        If genrexml <> "" Then
+            genrexml = Right(genrexml, Len(genrexml) - 1)
+            genrexml = genrexml.substring(0, InStr(genrexml, "|") - 1)
+        End If
+        If Actor <> "" Then Actor = Actor.Substring(1, Len(Actor) - 1)
+
+        Try
+
+            WriteLog("Http://www.thetvdb.com/api/" & "***" & "/series/" & seriesID & "/default/" & season & "/" & Episode)
+            myXMLDoc.Load("Http://www.thetvdb.com/api/" & apikey & "/series/" & seriesID & "/default/" & season & "/" & Episode)
+        Catch ex As Exception
+
+        End Try
+        Dim myNodeList2 As XmlNodeList
+        Dim myNode2 As XmlNode
+        myNodeList2 = myXMLDoc.SelectNodes("Data/Episode")
+
+        For Each myNode2 In myNodeList2
+            TVOverview = myNode2.SelectSingleNode("Overview").InnerText
+            EpisodeName = myNode2.SelectSingleNode("EpisodeName").InnerText
+            firstaired = myNode2.SelectSingleNode("FirstAired").InnerText
+            GuestStars = myNode2.SelectSingleNode("GuestStars").InnerText
+            Director = myNode2.SelectSingleNode("Director").InnerText
+            Writer = myNode2.SelectSingleNode("Writer").InnerText
+            episodeid = myNode2.SelectSingleNode("id").InnerText
+
+        Next
+
+        Dim XML As String
+        XML = "<?xml version='1.0' encoding='UTF-8'?><!DOCTYPE plist PUBLIC '-//Apple Computer//DTD PLIST 1.0//EN' 'http://www.apple.com/DTDs/PropertyList-1.0.dtd'><plist version=""1.0""><dict>"
+
+        GuestStars = GuestStars + "|" + Actor
+        If GuestStars <> "" Then
+            If GuestStars.IndexOf("|") = 1 Then GuestStars = GuestStars.substring(1, Len(GuestStars) - 1)
+
+            Dim guest As Object = 0
+            Do
+                ReDim Preserve Guests(guest)
+                Guests(guest) = GuestStars.substring(0, GuestStars.IndexOf("|"))
+                GuestStars = GuestStars.substring(InStr(GuestStars, "|"), Len(GuestStars) - Len(Guests(guest)) - 1)
+                guest += 1
+            Loop While GuestStars.IndexOf("|") > 0
+
+            XML = XML & "<key>cast</key><array>"
+            For Each guestname As Object In Guests
+                XML = XML & ("<dict><key>name</key><string>" & guestname & "</string></dict>")
+            Next
+
+            XML = XML & "</array>"
+        End If
+
+        If Director <> "" Then
+
+            If Director.IndexOf("|") = 1 Then Director = Director.substring(1, Len(Director) - 1)
+
+            Dim dircetor As Object = 0
+            Do
+                ReDim Preserve Directors(dircetor)
+                If InStr(Director, "|") = 0 Then
+                    Directors(dircetor) = Director
+                Else
+                    Directors(dircetor) = Director.substring(0, Director.IndexOf("|"))
+                    Director = Director.substring(InStr(Director, "|"), Len(Director) - Len(Directors(dircetor)) - 1)
+                End If
+                dircetor += 1
+            Loop While Director.IndexOf("|") > 0
+
+            XML = XML & "<key>directors</key><array>"
+            For Each direct As Object In Directors
+                XML = XML & ("<dict><key>name</key><string>" & direct & "</string></dict>")
+            Next
+            XML = XML & "</array>"
+
+        End If
+
+        If Writer <> "" Then
+
+            If Writer.IndexOf("|") = 1 Then Writer = Writer.substring(1, Len(Writer) - 1)
+
+            Dim writercount As Object = 0
+            Do
+                ReDim Preserve Writers(writercount)
+                If InStr(Writer, "|") = 0 Then
+                    Writers(writercount) = Writer
+                Else
+                    Writers(writercount) = Writer.substring(0, Writer.IndexOf("|"))
+                    Writer = Writer.substring(InStr(Writer, "|"), Len(Writer) - Len(Writers(writercount)) - 1)
+                End If
+                writercount += 1
+            Loop While Writer.IndexOf("|") > 0
+
+            XML = XML & "<key>screenwriters</key><array>"
+            For Each writr As Object In Writers
+                XML = XML & ("<dict><key>name</key><string>" & writr & "</string></dict>")
+            Next
+            XML = XML & "</array>"
+        End If
+
+        XML = XML & "</dict></plist>"
+
+        overviewxml = TVOverview
+
+        TVOverview = Left(Left(CType(overviewxml, String), 255), InStrRev(Left(CType(overviewxml, String), 255), ".", -1))
+        If TVOverview = "" Then TVOverview = Left(CType(overviewxml, String), 255)
+
+
+        Dim result As String = JSONRequest("http://ax.itunes.apple.com/WebObjects/MZStoreServices.woa/wa/wsSearch?term=" & show & " " & season & "&entity=tvSeason&limit=1")
+        Dim poster = parsejson3("artworkUrl60", result)
+        poster = Replace(poster, "60x60", "600x600", 1)
+
+        If poster = "Count" Or LCase(parsejson3("artistName", result)) <> LCase(Replace(show, " - ", "", 1)) Then
+            myXMLDoc.Load("Http://www.thetvdb.com/api/" & apikey & "/series/" & seriesID & "/banners.xml")
+            Dim myNodeList4 = myXMLDoc.SelectNodes("Banners/Banner[Season=" & season & "]")
+            For Each myNode4 As XmlNode In myNodeList4
+                banner = myNode4.SelectSingleNode("BannerPath").InnerText
+                Exit For
+            Next
+            TVGraphicURL = "http://www.thetvdb.com/banners/" & banner
+            If banner = "" Then TVPoster = False
+
+        Else
+            TVGraphicURL = poster
+        End If
+
+
+        banner = Currentdir & seriesID & season & ".jpg"
+        If File.Exists(CType(banner, String)) Then File.Delete(CType(banner, String))
+        RunExternal((Currentdir & "wget.exe"), (QuoteArg(TVGraphicURL) & " -O " & QuoteArg(banner)))
+
+        Dim fi As New FileInfo(CType(banner, String))
+        If fi.Length < 600 Then
+            TVGraphicURL = "http://www.thetvdb.com/banners/posters/" & seriesID & "-1.jpg"
+            banner = Currentdir & seriesID & season & ".jpg"
+            If File.Exists(banner) Then File.Delete(banner)
+            RunExternal((Currentdir & "wget.exe "), (QuoteArg(TVGraphicURL) & " -O " & QuoteArg(banner)))
+            fi = New FileInfo(CType(banner, String))
+            If fi.Length < 600 Then banner = ""
+        End If
+
+        LoadWebImageToPictureBox(frmMovie.pbartwork, TVGraphicURL)
+        frmMovie.rtbOverview.Text = TVOverview
+        frmMovie.lblDate.Text = firstaired
+
+        frmMovie.lbMovies.Items.Add(seriesname & " - Season " & season & ", Episode " & Episode)
+
+
+        If convertfirst = True Then
+
+            WriteLog("Converting " & fullfilename)
+            pushover("Converting " & fullfilename)
+            Dim proc1 As New Process
+            Dim start1 As New ProcessStartInfo((Currentdir & "ffprobe.exe"), (" -i " & Chr(34) & fullfilename & Chr(34)))
+            start1.UseShellExecute = False
+            start1.RedirectStandardError = True
+            proc1.StartInfo = start1
+
+            proc1.Start()
+            Dim cmdOutput As String
+            Using sr As StreamReader = proc1.StandardError
+                cmdOutput = sr.ReadToEnd()
+
+            End Using
+
+            Dim convertcmdline As Object = HBCmdLine
+            If InStr(cmdOutput, "Video: h264", CompareMethod.Text) = 0 And InStr(cmdOutput, "Video: x264", CompareMethod.Text) = 0 Then convertcmdline = Replace(HBCmdLine, "-c:v copy", "-c:v libx264", 1, -1, CompareMethod.Text)
+
+            If File.Exists(Replace(fullfilename, Extension, ".srt")) Then
+                RunExternal(Handbrakev, " -i " & Chr(34) & fullfilename & Chr(34) & " -i " & Chr(34) & Replace(fullfilename, Extension, ".srt") & Chr(34) & convertcmdline & " -map 1 -c:s mov_text " & Chr(34) & outputfile & Chr(34))
+            Else
+                RunExternal(Handbrakev, (" -i " & Chr(34) & fullfilename & Chr(34) & convertcmdline & " " & Chr(34) & outputfile & Chr(34)))
+            End If
+
+            If cancelled <> True And success = True Then
+                WriteLog("Deleting " & fullfilename & ".")
+            Else
+                WriteLog("Deleting " & outputfile & ".")
+                File.Delete(outputfile)
+                WriteLog("Renaming " & fullfilename & " to " & fullfilename + ".failed")
+                Try
+                    If File.Exists(fullfilename + ".failed") Then File.Delete(fullfilename + ".failed")
+                    File.Move(CType(fullfilename, String), fullfilename + ".failed")
+                Catch ex As Exception
+                    WriteLog("Unable to mark as failed. " & ex.ToString)
+                End Try
+            End If
+
+        End If
+
+        If cancelled <> True And success = True Then
+            WriteLog("")
+            Dim metadatafile
+            metadatafile = "metadata.txt"
+            Writetxt(metadatafile, ";FFMETADATA1")
+            Writetxt(metadatafile, "show=" & seriesname)
+            Writetxt(metadatafile, "media_type=10")
+            Writetxt(metadatafile, "title=" & EpisodeName)
+            Writetxt(metadatafile, "episode+sort=" & Episode)
+            Writetxt(metadatafile, "season_number=" & season)
+            Writetxt(metadatafile, "disc=" & season)
+            Writetxt(metadatafile, "track=" & Episode)
+            Writetxt(metadatafile, "description=" & TVOverview)
+            Writetxt(metadatafile, "synopsis=" & overviewxml)
+            Writetxt(metadatafile, "date=" & firstaired)
+            Writetxt(metadatafile, "genre=" & genrexml)
+            Writetxt(metadatafile, "network=" & networkxml)
+            Writetxt(metadatafile, "\")
+            If TVPoster = True Then
+                RunExternal(Currentdir & "atomicparsley.exe ", QuoteArg(outputfile) & " --hdvideo true" & " --TVShowName " & QuoteArg(seriesname) & " --stik " & """" & "TV Show" & """" & " --rDNSatom " & QuoteArg(XML) & " name=iTunMOVI domain=com.apple.iTunes --title " & QuoteArg(EpisodeName) & " --TVEpisodeNum " & Episode & " --TVSeasonNum " & season & " --disk " & """" & season & """" & " --tracknum " & Episode & " --description " & QuoteArg(TVOverview) & " -W --artwork " & QuoteArg(banner) & " --TVNetwork " & QuoteArg(networkxml) & " --year " & QuoteArg(firstaired) & " --genre " & QuoteArg(genrexml) & " --longdesc " & QuoteArg(overviewxml) & " -I " & QuoteArg(episodeid) & " --contentRating " & QuoteArg(contentxml))
+            Else
+                RunExternal(Currentdir & "atomicparsley.exe ", QuoteArg(outputfile) & " --hdvideo true" & " --TVShowName " & QuoteArg(seriesname) & " --stik " & """" & "TV Show" & """" & " --rDNSatom " & QuoteArg(XML) & " name=iTunMOVI domain=com.apple.iTunes --title " & QuoteArg(EpisodeName) & " --TVEpisodeNum " & Episode & " --TVSeasonNum " & season & " --disk " & """" & season & """" & " --tracknum " & Episode & " --description " & QuoteArg(TVOverview) & " --TVNetwork " & QuoteArg(networkxml) & " --year " & QuoteArg(firstaired) & " --genre " & QuoteArg(genrexml) & " --longdesc " & QuoteArg(overviewxml) & " -W -I " & QuoteArg(episodeid) & " --contentRating " & QuoteArg(contentxml))
+            End If
+
+            Sleep(5000)
+
+            WriteLog(vbCrLf & "Tagged as:" & vbCrLf & "Show: " & seriesname & vbCrLf & "Season: " & season & vbCrLf & "Episode Name: " & EpisodeName & vbCrLf & "Overview: " & TVOverview & vbCrLf & "Long Description: " & overviewxml & vbCrLf & "Artwork: " & TVGraphicURL & vbCrLf & "Rating: " & contentxml)
+            WriteLog("Moving " & outputfile & " to " & movetofolder & ".")
+
+            Try
+                My.Computer.FileSystem.MoveFile(CType(outputfile, String), Path.Combine(CType(movetofolder, String), Path.GetFileName(CType(outputfile, String))), True)
+            Catch ex As Exception
+                WriteLog("Unable to move " & outputfile & ". " & ex.Message)
+            End Try
+            pushover("Converted " & seriesname & " Season " & season & " Episode " & Episode & " - " & EpisodeName)
+
+            If ShowDosBox <> True Then
+
+                WriteLog("Deleting" & fullfilename & ".")
+                File.Delete(CType(fullfilename, String))
+                WriteLog("Creating dummy file " & fullfilename & ".")
+            Else
+                File.Move(CType(fullfilename, String), CType(fullfilename + ".done", String))
+                WriteLog("Creating dummy file " & fullfilename & ".")
+            End If
+
+        Else
+            WriteLog("Encoding failed, or was cancelled by the user.")
+            checkforfailed()
+        End If
+
+        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.xml")
+            WriteLog("Deleting " & foundFile & ".")
+            System.IO.File.Delete(foundFile)
+        Next
+        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.jpg")
+            WriteLog("Deleting " & foundFile & ".")
+            System.IO.File.Delete(foundFile)
+        Next
+
+        t.Start()
+        ClearVariables()
+    End Sub
+
+    Public Sub tagmovie()
+        frmMovie.lbMovies.Items.Clear()
+        frmMovie.rtbOverview.Clear()
+        frmMovie.pbartwork.Image = Nothing
+        frmMovie.FileSystemWatcher1.EnableRaisingEvents = False
+        Dim fileext As Object = LCase(IO.Path.GetExtension(CType(fullfilename, String)))
+
+        If fullfilename = "" Then
+
+        End If
+
+        MovieName = Replace(filename, fileext, "")
+        If MovieName = "" Then Exit Sub
+
+        If fileext = ".mkv" Or fileext = ".avi" Or fileext = ".ts" Then
+            convertfirst = True
+            filename = Replace(filename, fileext, "")
+            filename = filename + ".m4v"
+        ElseIf dvd = True Then
+            convertfirst = True
+            workingfolder = tempfolder + "\"
+            filename = filename + ".m4v"
+        End If
+
+        Dim myXMLDoc As XmlDocument
+        Dim chosenArray As New ArrayList
+        myXMLDoc = New XmlDocument
+
+        Dim myNode As XmlNode
+        Dim result As String
+        Dim i As Object = 0
+
+        Dim tmdb As Object = New Tmdb(CType(MOVIEAPIKEY, String))
+
+        If InStr(MovieName, "imdb[") Then
+            Dim start = Mid(MovieName, InStr(MovieName, "imdb["))
+            start = Replace(start, "imdb[", "")
+            Dim output = start.ToString.IndexOf("]")
+            start = Left(start, start.ToString.IndexOf("]"))
+            result = JSONRequest("http://api.themoviedb.org/3/movie/" & start & "?api_key=" & MOVIEAPIKEY & "&LANGUAGE=EN")
+
+
+            Dim output2 = tmdb.getmoviebyimdb(start)
+
+            overview(0) = output2.Overview
+            mname(0) = output2.title
+            released(0) = output2.release_date
+
+            id(0) = output2.id
+            frmMovie.lbMovies.Items.Add(mname(0))
+            graphicurl(0) = "http://image.tmdb.org/t/p/original" & output2.poster_path
+            i = 1
+        Else
+            Dim finalstring As Object = tmdb.searchmovie(Mid(CType(MovieName, String), 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
+
+            i = 0
+
+            Dim chosenArray2 As New ArrayList
+            chosenArray2 = CType(ParseJson("poster_path", result), ArrayList)
+
+            i = 0
+            Dim count As Object = 0
+            count = CType(finalstring.results, Object).Count
+
+            If count = 0 Or MovieName = "DVD VIDEO" Then
+                If MovieName = "" Then Exit Sub
+                filename = MovieName + ".m4v"
+                result = JSONRequest("http://api.themoviedb.org/3/search/movie?api_key=" & MOVIEAPIKEY & "&query=" & MovieName & "&language=en")
+                chosenArray2 = CType(ParseJson("poster_path", result), ArrayList)
+                chosenArray = CType(newparsejson(result), ArrayList)
+                count = chosenArray.Count
+
+            End If
+
+            For i = 0 To finalstring.total_results - 1
+                mname(i) = finalstring.results(i).original_title
+                released(i) = finalstring.results(i).release_date
+                id(i) = finalstring.results(i).ID
+                Dim output2 = tmdb.getmovieinfo(id(i))
+                overview(i) = output2.overview
+
+
+                frmMovie.lbMovies.Items.Add(mname(i))
+                Dim posterfound As Object = False
+                Try
+                    graphicurl(i) = "http://image.tmdb.org/t/p/original" & finalstring.results(i).poster_path
+                Catch ex As Exception
+
+                End Try
+                If i = 5 Then Exit For
+            Next
+        End If
+
+        banner = CType((MovieName + ".jpg"), Object)
+
+        If i = 0 Then
+            filename = CType((MovieName + ".m4v"), Object)
+            filename = CheckAndClean(filename)
+            Verified()
+            ClearVariables()
+            Exit Sub
+        End If
+
+        frmMovie.lbMovies.SelectedIndex = 0
+        Verified()
+
+
+        ClearVariables()
+
+    End Sub
+
+    Private Function CheckAndClean(StringToCheck As String) As String
+        Dim sWebchar As String = "/,:,*,?,"",<,>,|"
+        Dim WebArray() As String = Split(sWebchar, ",")
+        Dim sWeb As String
+        Dim lLoop As Object
+        sWeb = StringToCheck
+
+        For lLoop = 0 To WebArray.Length - 1
+            sWeb = Replace(sWeb, WebArray(CType(lLoop, Integer)), "")
+        Next lLoop
+
+        Return sWeb
+
+    End Function
+
+    Private Function QuoteArg(ByVal value As Object) As String
+        Dim text As String = If(value Is Nothing, "", value.ToString())
+        Dim sb As New System.Text.StringBuilder()
+        Dim backslashes As Integer = 0
+        sb.Append(""""c)
+        For Each c As Char In text
+            If c = "\"c Then
+                backslashes += 1
+            ElseIf c = """"c Then
+                sb.Append("\"c, backslashes * 2 + 1)
+                sb.Append(c)
+                backslashes = 0
+            Else
+                sb.Append("\"c, backslashes)
+                sb.Append(c)
+                backslashes = 0
+            End If
+        Next
+        sb.Append("\"c, backslashes * 2)
+        sb.Append(""""c)
+        Return sb.ToString()
+    End Function
+
+    Public Sub Verified()
+        t.Stop()
+        updatetimer.Stop()
+        frmMovie.btnQuit.Enabled = False
+        frmMovie.btnRetry.Enabled = False
+        frmMovie.btnViewLog.Enabled = False
+        frmMovie.btnWriteTags.Enabled = False
+        frmMovie.btnForceSearch.Enabled = False
+        frmMovie.btnCancel.Enabled = True
+        frmMovie.btnCancel.Visible = True
+        frmMovie.ToolStrip1.Enabled = False
+        PleaseWait("Converting. This may take several hours.")
+        Dim moviegenre As Object
+        Dim waittask As New Task(Sub() PleaseWait("Converting. This may take several hours."))
+        waittask.Start()
+        waittask.Wait()
+
+        Dim urlx As Object
+        Dim xmls As Object
+        Dim tmdb As Object
+        Dim currentselection As Object
+
+        currentselection = frmMovie.lbMovies.SelectedIndex
+
+        Dim myXMLDoc As XmlDocument
+
+        Dim cast As Object
+
+        If currentselection >= 0 Then
+
+            frmPleaseWait.Close()
+            frmMovie.Enabled = True
+            frmMovie.Focus()
+
+            myXMLDoc = New XmlDocument
+
+            WriteLog("")
+            WriteLog("Converting " & mname(currentselection) & ". This may take several hours.")
+            WriteLog("")
+
+            WriteLog("http://api.themoviedb.org/3/movie/" & id(currentselection) & "?api_key=" & "***" & "&language=en")
+            tmdb = New WatTmdb.V3.Tmdb(CType(MOVIEAPIKEY, String))
+            Dim output = tmdb.getmovieinfo(CType(id(currentselection), String))
+            urlx = CType(graphicurl(currentselection), Object)
+
+            Try
+                moviegenre = output.genres(0).name
+            Catch ex As Exception
+
+            End Try
+
+
+            longoverview(currentselection) = CType(output.overview, Object)
+            overview(currentselection) = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), InStrRev(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), ".", -1))
+
+            If overview(currentselection) = "" Then overview(currentselection) = Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255)
+
+
+            Dim output2 = tmdb.getmoviereleases(CType(id(currentselection), String))
+
+            For Each country As Object In output2.countries
+                If country.iso_3166_1 = "US" Then
+                    rating(currentselection) = CType(country.certification, Object)
+                    Exit For
+                End If
+            Next
+
+            xmls = "<?xml version='1.0' encoding='UTF-8'?><!DOCTYPE plist PUBLIC '-//Apple Computer//DTD PLIST 1.0//EN' 'http://www.apple.com/DTDs/PropertyList-1.0.dtd'><plist version=""1.0""><dict>"
+
+            xmls = xmls & "<key>cast</key><array>"
+
+            Dim casts = tmdb.getmoviecast(CType(id(currentselection), String))
+
+            graphicurl(currentselection) = urlx
+
+            cast = False
+            For Each castmember As Object In casts.cast
+                xmls = xmls & ("<dict><key>name</key><string>" + castmember.name + "</string></dict>")
+            Next
+            xmls = xmls & "</array>"
+
+            xmls = xmls & "<key>directors</key><array>"
+            For Each crewmember As Object In casts.crew
+                If crewmember.job = "Director" Then xmls = xmls & ("<dict><key>name</key><string>" + crewmember.name + "</string></dict>")
+            Next
+            xmls = xmls & "</array>"
+
+            xmls = xmls & "<key>producers</key><array>"
+            For Each crewmember As Object In casts.crew
+                If crewmember.job = "Producer" Then xmls = xmls & ("<dict><key>name</key><string>" + crewmember.name + "</string></dict>")
+            Next
+            xmls = xmls & "</array>"
+
+            xmls = xmls & "</dict></plist>"
+
+
+            Shell("wget.exe " & QuoteArg(graphicurl(currentselection)) & " -O " & QuoteArg(banner))
+
+
+        End If
+
+        filename = CheckAndClean(filename)
+        Dim Episode = filename
+
+        If convertfirst = True Then
+            filename = workingfolder + filename
+            foldername = Replace(filename, ".m4v", "")
+            WriteLog("Conversion is required.")
+            If dvd = True And Len(fullfilename) <= 3 Then
+                WriteLog("Converting DVD " & fullfilename & " to " & filename & ".")
+                If GetSetting("Convertag", "Encode", "Setting", "") = "MKV" Then
+                    SaveSetting("Convertag", "Encode", "Setting", "M4V2")
+                    SetCmdLine()
+                    RunExternal(Currentdir & Handbrakev, " -i " & fullfilename & " " & HBCmdLine & Chr(34) & filename & Chr(34))
+                    SaveSetting("Convertag", "Encode", "Setting", "MKV")
+                    SetCmdLine()
+                Else
+                    RunExternal(Handbrakev, (" -i " & fullfilename & " " & HBCmdLine & Chr(34) & filename & Chr(34)))
+                End If
+                WriteLog("Ejecting DVD")
+            Else
+                WriteLog("Converting " & fullfilename & " to " & filename & ".")
+                pushover("Converting " & fullfilename)
+                Dim proc1 As New Process
+                Dim start1 As New ProcessStartInfo((Currentdir & "ffprobe.exe"), (" -i " & Chr(34) & fullfilename & Chr(34)))
+                start1.UseShellExecute = False
+                start1.RedirectStandardError = True
+                proc1.StartInfo = start1
+                proc1.Start()
+                Dim cmdOutput As String
+                Using sr As StreamReader = proc1.StandardError
+                    cmdOutput = sr.ReadToEnd()
+
+
+                End Using
+
+                Dim convertcmdline As Object = HBCmdLine
+                If InStr(cmdOutput, "Video: h264") = 0 And InStr(cmdOutput, "Video: x264") = 0 Then convertcmdline = Replace(HBCmdLine, "-c:v copy", "-c:v libx264", 1, -1, CompareMethod.Text)
+
+                If File.Exists(Replace(CType(fullfilename, String), Extension, ".en.srt")) Then
+                    RunExternal(Handbrakev, " -i " & Chr(34) & fullfilename & Chr(34) & " -i " & Chr(34) & Replace(CType(fullfilename, String), Extension, ".en.srt") & Chr(34) & convertcmdline & " -map 1 -c:s mov_text " & Chr(34) & filename & Chr(34))
+                Else
+                    RunExternal(Handbrakev, (" -i " & Chr(34) & fullfilename & Chr(34) & convertcmdline & " " & Chr(34) & filename & Chr(34)))
+                End If
+
+            End If
+
+        Else
+            filename = fullfilename
+
+        End If
+
+        If cancelled <> True And success = True Then
+            WriteLog("Conversion completed succesfully")
+            If dvd = True And Len(fullfilename) > 3 Then
+                WriteLog("Renaming " & fullfilename & " to " & Replace(fullfilename, "VIDEO_TS", "DONE"))
+                Dim newname
+                newname = Replace(fullfilename, "stream", "done")
+                newname = Replace(newname, "video_ts", "DONE")
+                Directory.Move(fullfilename, newname)
+            ElseIf dvd = True And convertfirst = True Then
+
+
+            End If
+
+            If currentselection >= 0 Then
+                Dim artworkparameters As Object = QuoteArg(filename) & " --hdvideo true" & " --title " & QuoteArg(mname(currentselection)) & " --stik " & Chr(34) & "Short Film" & Chr(34) & " --rDNSatom " & QuoteArg(xmls) & " name=iTunMOVI domain=com.apple.iTunes --genre " & QuoteArg(moviegenre) & " --year " & QuoteArg(released(currentselection)) & " --description " & QuoteArg(overview(currentselection)) & " --artwork " & QuoteArg(banner) & " --contentRating " & QuoteArg(rating(currentselection)) & " --longdesc " & QuoteArg(longoverview(currentselection)) & " -W"
+                WriteLog("Tagging movie.")
+                RunExternal(Currentdir & "atomicparsley.exe", artworkparameters)
+
+                Sleep(5000)
+
+                WriteLog("")
+
+                WriteLog("Writing tags for " & mname(currentselection))
+
+                WriteLog("")
+                WriteLog("Tagged as:")
+
+
+                WriteLog("Movie: " & mname(currentselection))
+
+                WriteLog("Description: " + longoverview(currentselection))
+
+                WriteLog("Year: " + released(currentselection))
+                WriteLog("Genre: " + moviegenre)
+                WriteLog("Artwork: " + graphicurl(currentselection))
+                WriteLog("")
+
+
+            End If
+
+            WriteLog("Moving " & filename & " to " & movetofolder & ".")
+            File.Move(filename, movetofolder & "\" & Episode)
+            pushover("Converted " & mname(currentselection))
+
+
+            If dvd <> True Then
+                WriteLog("Cleanup - Deleting " & fullfilename & ".")
+
+                If ShowDosBox = True Then
+                    File.Move(fullfilename, fullfilename + ".done")
+                Else
+                    File.Delete(fullfilename)
+                    WriteLog("Creating dummy file " & fullfilename & ".")
+                End If
+            End If
+
+        Else
+            WriteLog(vbCrLf & vbCrLf & "Encoding failed or was cancelled.")
+            WriteLog("Cleanup - Deleting " & filename & ".")
+            File.Delete(filename)
+
+            If dvd = True And Len(fullfilename) <= 3 Then
+
+            Else
+                WriteLog("Moving " & fullfilename & " to " & fullfilename + ".failed")
+                File.Move(fullfilename, fullfilename + ".failed")
+            End If
+            checkforfailed()
+        End If
+
+        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.xml")
+            WriteLog("Cleanup - Deleting " & foundFile & ".")
+            System.IO.File.Delete(foundFile)
+        Next
+        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.jpg")
+            WriteLog("Cleanup - Deleting " & foundFile & ".")
+            System.IO.File.Delete(foundFile)
+        Next
+
+        If dvd = True Then
+            Try
+                WriteLog("Cleanup - Deleting " & foldername & ".")
+                Directory.Delete(foldername, True)
+            Catch ex As Exception
+                WriteLog(ex.ToString)
+            End Try
+        End If
+
+        frmMovie.lblDate.Text = ""
+        frmMovie.rtbOverview.Text = ""
+        frmMovie.lbMovies.Items.Clear()
+        frmMovie.pbartwork.Image = Nothing
+        frmMovie.btnWriteTags.Enabled = False
+        frmMovie.Enabled = True
+        frmMovie.Focus()
+        t.Start()
+        updatetimer.Start()
+        ClearVariables()
+
+    End Sub
+
+    Private Sub sleep(p1 As Integer)
+        Threading.Thread.Sleep(p1)
+    End Sub
+
+    Public Sub handbrake()
+        Process.Start(CType(Currentdir & Handbrakev, String), ("-i " & fullfilename & " -o """ & Currentdir & filename & ".m4v""" & " --main-feature --preset=AppleTV"))
+    End Sub
+
+
+    Public Sub ShowFolders()
+        watcher.EnableRaisingEvents = False
+        t.Stop()
+        updatetimer.Stop()
+
+        If dvd <> True Then
+            PleaseWait("Please wait while we scan for video files.")
+            Dim InternetAvailable As Boolean = True
+
+            Dim urls() As Object = {"http://www.google.com"}
+            For Each Url2 As Object In urls
+                If Not IsConnectionAvailable(CType(Url2, String)) Then
+                    InternetAvailable = False
+                    Exit For
+                End If
+            Next
+
+            If InternetAvailable Then
+                CheckSpace()
+                If GetFreeSpace(movetofolder) > 10 And watchfolder <> "" Then
+                    allFiles.Clear()
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.m4v"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.mp4"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.avi"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.mkv"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.ts"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.vob"))
+                    allFiles.AddRange(Findfiletype(watchfolder, "*.m2ts"))
+                    allFiles.Sort()
+                    checkforfailed()
+
+                    Dim tempdesc As Object
+
+                    Dim CurrentFile As Object
+                    For CurrentFile = 0 To allFiles.Count - 1
+
+                        Dim foundFile As New IO.FileInfo(CType(allFiles(CType(CurrentFile, Integer)), String))
+
+
+                        Extension = Path.GetExtension(CType(allFiles(CType(CurrentFile, Integer)), String))
+                        tempdesc = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
+                        If tempdesc = 0 Then tempdesc = InStr(foundFile.DirectoryName, "BDMV")
+
+                        If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(UCase(allFiles(CType(CurrentFile, Integer))), UCase(movetofolder)) = 0 And Not FileInUse(CType(allFiles(CType(CurrentFile, Integer)), String)) And InStr(Replace(CType(allFiles(CInt(CurrentFile)), String), watchfolder, ""), "fix.mkv", CompareMethod.Text) = 0 Then
+                            fullfilename = LCase(allFiles(CType(CurrentFile, Integer)))
+                            filename = Replace(CType(fullfilename, String), watchfolder, "", 1, -1, CompareMethod.Binary)
+                            WriteLog("Found " & CType(fullfilename, String) + ".")
+
+                            Do While InStr(filename, "\") > 0
+                                filename = Mid(CType(filename, String), InStr(filename, "\") + 1, Len(filename))
+                            Loop
+
+                            workingfolder = tempfolder & "\"
+
+                            If MediaType() = 1 Then
+                                WriteLog(filename & " is a TV show.")
+                                frmPleaseWait.Close()
+                                frmMovie.Enabled = True
+                                frmMovie.Focus()
+                                tagtvShow()
+                            Else
+
+                                WriteLog(filename & " is a movie.")
+                                frmPleaseWait.Close()
+                                frmMovie.Enabled = True
+                                frmMovie.Focus()
+
+                                tagmovie()
+
+                            End If
+                            Exit For
+                        ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
+                            filename = Replace(foundFile.DirectoryName, "\VIDEO_TS", "")
+                            filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
+                            fullfilename = LCase(foundFile.Directory.ToString)
+
+                            If InStr(allFiles(CInt(CurrentFile)), ".ripit") = 0 Then
+                                Do While InStr(filename, "\") > 0
+                                    filename = LCase(Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename)))
+                                Loop
+
+
+                                WriteLog(filename & " is a DVD movie.")
+                                dvd = True
+                                convertfirst = True
+                                frmPleaseWait.Close()
+                                frmMovie.Enabled = True
+                                frmMovie.Focus()
+
+
+                                tagmovie()
+                                Exit For
+
+                            End If
+                        End If
+
+                    Next
+                End If
+            Else
+                WriteLog("Internet connection is not available.")
+                nointernet()
+            End If
+
+            frmPleaseWait.Close()
+            frmMovie.Enabled = True
+            frmMovie.Focus()
+
+        End If
+
+        ClearVariables()
+
+        t.Start()
+        updatetimer.Start()
+
+    End Sub
+    Public Sub newfile(ByVal sender As Object, ByVal e As IO.FileSystemEventArgs)
+
+        queuelist.Enqueue(e.ToString)
+
+        Dim InternetAvailable As Boolean = True
+        Dim urls() As Object = {"http://api.dvdxml.com/", "http://www.thetvdb.com", "http://api.themoviedb.org"}
+        For Each Url2 As Object In urls
+            If Not IsConnectionAvailable(CType(Url2, String)) Then
+                InternetAvailable = False
+                Exit For
+            End If
+        Next
+
+        If InternetAvailable Then
+            CheckSpace()
+
+            If GetFreeSpace(movetofolder) > 10 And watchfolder <> "" Then
+                checkforfailed()
+
+                Dim foundFile As New IO.FileInfo(e.FullPath)
+                Extension = Path.GetExtension(e.FullPath)
+                Dim tempdesc As Object
+
+                tempdesc = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
+
+                If tempdesc = 0 Then tempdesc = InStr(foundFile.DirectoryName, "BDMV")
+
+                Dim tempdesc2 As String = UCase(e.FullPath)
+
+                If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(tempdesc2, UCase(movetofolder)) = 0 And Not FileInUse(e.FullPath) Then
+
+                    fullfilename = LCase(e.FullPath)
+                    filename = Replace(CType(fullfilename, String), watchfolder, "")
+                    WriteLog("Found " + CType(fullfilename, String) + ".")
+
+
+                    Do While InStr(filename, "\") > 0
+                        filename = Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename))
+                    Loop
+
+                    workingfolder = tempfolder & "\"
+                    If MediaType() = 1 Then
+                        WriteLog(filename & " is a TV show.")
+                        frmPleaseWait.Close()
+                        frmMovie.Enabled = True
+                        frmMovie.Focus()
+                        tagtvShow()
+                    Else
+                        WriteLog(filename & " is a movie.")
+                        frmPleaseWait.Close()
+                        frmMovie.Enabled = True
+                        frmMovie.Focus()
+                        tagmovie()
+                    End If
+
+                ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
+                    filename = Replace(foundFile.DirectoryName, "\VIDEO_TS", "")
+                    filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
+                    fullfilename = LCase(foundFile.Directory.ToString)
+
+                    If InStr(e.FullPath, ".ripit") = 0 Then
+                        Do While InStr(filename, "\") > 0
+                            filename = LCase(Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename)))
+                        Loop
+
+                        WriteLog(filename & " is a DVD movie.")
+                        dvd = True
+                        convertfirst = True
+                        frmPleaseWait.Close()
+                        frmMovie.Enabled = True
+                        frmMovie.Focus()
+                        tagmovie()
+
+                    End If
+                End If
+            End If
+        Else
+            WriteLog("Internet connection is not available.")
+            nointernet()
+        End If
+
+
+        frmPleaseWait.Close()
+        frmMovie.Enabled = True
+        frmMovie.Focus()
+
+        ClearVariables()
+        t.Start()
+        updatetimer.Start()
+        watcher.EnableRaisingEvents = True
+    End Sub
+
+    Public Sub WriteLog(ByVal sLogEntry As String)
+        On Error GoTo L0
+
+        Dim objFSO As Object
+        Dim objTextStream As Object
+        Dim objFile1 As New FileInfo(CType(sLogFile, String))
+        If objFile1.Directory.Exists = False Then
+            System.IO.Directory.CreateDirectory(objFile1.Directory.FullName)
+        End If
+
+        objFSO = CreateObject("Scripting.FileSystemObject")
+
+        iLogSize = GetLogSize(CType(sLogFile, String))
+
+        If iLogSize > 2000000 Then
+            objFSO.CopyFile(sLogFile, sLogPath & (Now.Month.ToString) & (Now.Day.ToString) & (Now.Year.ToString) & ".log", True)
+            objTextStream = Nothing
+            objFSO.DeleteFile(sLogFile)
+        End If
+
+        objTextStream = objFSO.OpenTextFile(sLogFile, 8, True)
+
+        objTextStream.WriteLine(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
+
+        My.Application.Log.WriteEntry(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
+        objTextStream.Close()
+L0:
+    End Sub
+
+    Public Sub SetCmdLine()
+        If GetSetting("Convertag", "Encode", "Setting") = "MKV" Then
+
+            Handbrakev = Currentdir & "ffmpeg.exe"
+            HBCmdLine = " -strict -2 -map 0:v:0 -map 0:a:0 -map 0:a:0 -c:v copy -c:a:0 ac3 -b:a:0 640k -c:a:1 aac -b:a:1 160k -c:s mov_text -movflags +faststart"
+
+        ElseIf GetSetting("Convertag", "Encode", "Setting") = "M4V" Then
+            If is64bit = True Then
+                Handbrakev = Currentdir & "Handbrakecli64.exe "
+            Else
+                Handbrakev = Currentdir & "Handbrakecli.exe "
+            End If
+            HBCmdLine = DefaultHBCmdline & " --preset=""AppleTV"" -o "
+
+        Else
+            If is64bit = True Then
+                Handbrakev = Currentdir & "Handbrakecli64.exe "
+            Else
+                Handbrakev = Currentdir & "Handbrakecli.exe "
+            End If
+            HBCmdLine = DefaultHBCmdline & " --preset=""AppleTV 3"" -o "
+
+        End If
+
+    End Sub
+
+    Public Sub ClearVariables()
+        season = Nothing
+        foldername = Nothing
+        MovieName = Nothing
+        returnvalue = Nothing
+        TVPoster = True
+        AirDate = Nothing
+        banner = Nothing
+        TVGraphicURL = Nothing
+        longdesc = Nothing
+        seriesname = Nothing
+        genre = Nothing
+        EpisodeName = Nothing
+        episodexml = Nothing
+        TVOverview = Nothing
+        convertfirst = Nothing
+        series = Nothing
+        GuestStars = Nothing
+        Guests = Nothing
+        Directors = Nothing
+        Writers = Nothing
+        Actor = Nothing
+        success = True
+        Episode = Nothing
+        convertfirst = Nothing
+        dvd = Nothing
+        genre = Nothing
+        cancelled = Nothing
+        overview(100) = Nothing
+        mname(100) = Nothing
+        id(100) = Nothing
+        longoverview(100) = Nothing
+        graphicurl(100) = Nothing
+        rating(100) = Nothing
+        convertfirst = Nothing
+        released(100) = Nothing
+        fullfilename = Nothing
+        filename = Nothing
+        frmMovie.lblDate.Text = Nothing
+        frmMovie.lbMovies.Items.Clear()
+        frmMovie.pbartwork.Image = Nothing
+        frmMovie.rtbOverview.Text = Nothing
+        frmPleaseWait.Close()
+        frmMovie.Enabled = True
+        With frmMovie
+            .btnCancel.Enabled = False
+            .btnCancel.Visible = False
+            .btnForceSearch.Enabled = True
+            .btnQuit.Enabled = True
+            .btnViewLog.Enabled = True
+            .ToolStrip1.Enabled = True
+        End With
+
+        Application.DoEvents()
+
+    End Sub
+
+    Public Sub Sendmail(ByVal Sendto As String, ByVal subject As String, ByVal from As String, ByVal msgbody As String)
+
+        Dim SmtpMail As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient()
+        Dim mailMsg As New MailMessage()
+
+        SmtpMail.EnableSsl = True
+        SmtpMail.Credentials = New System.Net.NetworkCredential("mailer@mail.example", "YOUR_SMTP_PASSWORD")
+        SmtpMail.Port = 587
+        SmtpMail.Host = "smtp.gmail.com"
+        mailMsg = New MailMessage()
+        mailMsg.From = New MailAddress(from)
+        mailMsg.To.Add(Sendto)
+        mailMsg.Subject = subject
+        mailMsg.Body = msgbody
+        Try
+            SmtpMail.Send(mailMsg)
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Public Sub CheckSpace()
+        Try
+            If (GetFreeSpace(movetofolder) < 50) And (Date.Compare(My.Settings.LastSent, Today) <> 0) Then
+                pushover(My.Computer.Name & " has only " & GetFreeSpace(movetofolder) & "gb of free space on their server.")
+                My.Settings.LastSent = Today
+                My.Settings.Save()
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Sub ResetFails()
+
+        For Each s As Object In failedfiles
+            Try
+                System.IO.File.Move(CType(s, String), Replace(CType(s, String), ".failed", ""))
+            Catch ex As Exception
+                WriteLog("Unable to rename " & s.ToString & ". " & ex.ToString)
+            End Try
+        Next s
+
+        frmMovie.btnRetry.Enabled = False
+    End Sub
+
+    Public Sub checkforfailed()
+        Try
+            frmMovie.Enabled = False
+            failedfiles.Clear()
+            failedfiles.AddRange(Findfiletype(watchfolder, "*.failed"))
+
+            If failedfiles.Count > 0 Then
+                frmMovie.btnRetry.Enabled = True
+            Else
+                frmMovie.btnRetry.Enabled = False
+            End If
+
+            frmMovie.Enabled = True
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    Public Sub CheckOptical()
+        frmMovie.btnWriteTags.Enabled = False
+        PleaseWait("Checking for DVD movie.")
+        Try
+
+            For Each drive As DriveInfo In DriveInfo.GetDrives()
+                If drive.DriveType = DriveType.CDRom Then
+                    Dim dev As New DirectoryInfo((drive.Name & "\video_ts"))
+                    If dev.Exists Then
+
+                        dvd = True
+                        Debug.WriteLine(drive.Name)
+
+                        fullfilename = drive.Name
+                        Try
+                            filename = Replace(drive.VolumeLabel, "_", " ")
+                            driveletter = drive.Name
+
+                            If dvdxml(driveletter) = " 0" Then
+                                filename = Replace(drive.VolumeLabel, "_", " ")
+
+                            Else
+                                filename = dvdxml(driveletter)
+
+                            End If
+
+                        Catch ex As IOException
+                            frmMovie.rtbOverview.Text = "Optical drive is not ready."
+                        End Try
+
+
+                        frmPleaseWait.Close()
+                        frmMovie.Enabled = True
+                        frmMovie.Focus()
+                        tagmovie()
+                        dvd = True
+                    End If
+
+                End If
+            Next
+
+        Catch ex As Exception
+
+        End Try
+
+
+    End Sub
+
+    Private Sub nointernet()
+        frmMovie.rtbOverview.Text = "Internet connection is unavailable as this time."
+    End Sub
+    Public Sub PleaseWait(ByVal msg As String)
+        frmPleaseWait.Show()
+        frmMovie.Enabled = False
+        frmPleaseWait.lblMsg.Text = msg
+
+        Application.DoEvents()
+
+    End Sub
+    Public Sub UpdateXBMC()
+        If My.Settings.XBMCIP <> "" Then
+            WriteLog("Sending XBMC Update command.")
+            Dim WebPage As Object = "http://" & My.Settings.XBMCIP & "/xbmcCmds/xbmcHttp/?parameter=XBMC.updatelibrary%28video%29&command=ExecBuiltIn"
+            If InStr(RunExternal(Currentdir & "wget", (Chr(34) & WebPage & Chr(34))), "OK") <> 0 Then
+                WriteLog("XBMC update sent succesfully.")
+            Else
+                WriteLog("XBMC Update failed")
+            End If
+
+        End If
+    End Sub
+
+    Public Sub Writetxt(ByVal sLogFile As String, ByVal sLogEntry As String)
+        Try
+
+            Dim objFile1 As New FileInfo(sLogFile)
+            If objFile1.Directory.Exists = False Then
+                System.IO.Directory.CreateDirectory(objFile1.Directory.FullName)
+            End If
+
+            IO.File.AppendAllText(sLogFile, sLogEntry & vbCrLf)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Class clsMovie
+        Public title As String
+        Public poster_path As String
+        Public Genre As String
+        Public Overview As String
+        Public release_date As String
+        Public Rating As String
+        Public ID As String
+        Public backdrop_path As String
+        Public original_title As String
+        Public popularity As String
+
+    End Class
+
+    Public Class clsCast
+        Public name As String
+
+
+    End Class
+
+    Public Class rxargs
+        Public filename As String
+        Public arguments As String
+    End Class
+End Module
