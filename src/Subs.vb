@@ -410,6 +410,7 @@ Module Subs
                 WriteLog("Unable to move " & outputfile & ". " & ex.Message)
             End Try
             pushover("Converted " & seriesname & " Season " & season & " Episode " & Episode & " - " & EpisodeName)
+            UpdateXBMC()
 
             If ShowDosBox <> True Then
 
@@ -701,7 +702,7 @@ Module Subs
                 If GetSetting("Convertag", "Encode", "Setting", "") = "MKV" Then
                     SaveSetting("Convertag", "Encode", "Setting", "M4V2")
                     SetCmdLine()
-                    RunExternal(Currentdir & Handbrakev, " -i " & fullfilename & " " & HBCmdLine & Chr(34) & filename & Chr(34))
+                    RunExternal(Handbrakev, " -i " & fullfilename & " " & HBCmdLine & Chr(34) & filename & Chr(34))
                     SaveSetting("Convertag", "Encode", "Setting", "MKV")
                     SetCmdLine()
                 Else
@@ -783,6 +784,7 @@ Module Subs
             WriteLog("Moving " & filename & " to " & movetofolder & ".")
             File.Move(filename, movetofolder & "\" & Episode)
             pushover("Converted " & mname(currentselection))
+            UpdateXBMC()
 
 
             If dvd <> True Then
@@ -1318,6 +1320,154 @@ L0:
 
         End Try
     End Sub
+
+    ''' <summary>
+    ''' TVShow when filename carries a season and episode mark such as ".S01E02", the one tagtvShow
+    ''' parses; else Movie.
+    ''' </summary>
+    Public Function MediaType() As Integer
+        If Regex.IsMatch(filename, "\.[Ss][0-9]+[Ee][0-9]+") Then Return TVShow
+        Return Movie
+    End Function
+
+    Public Function Findfiletype(ByVal folder As String, ByVal pattern As String) As String()
+        Return Directory.GetFiles(folder, pattern, SearchOption.AllDirectories)
+    End Function
+
+    Public Function FileInUse(ByVal path As String) As Boolean
+        Try
+            Using stream As New FileStream(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            End Using
+            Return False
+        Catch ex As Exception
+            Return True
+        End Try
+    End Function
+
+    Public Function GetLogSize(ByVal logfile As String) As Long
+        If Not File.Exists(logfile) Then Return 0
+        Return New FileInfo(logfile).Length
+    End Function
+
+    ''' <summary>
+    ''' Free space in whole gigabytes of the drive that holds folder: the drive whose root is the
+    ''' longest start of the folder's full path.
+    ''' </summary>
+    Public Function GetFreeSpace(ByVal folder As String) As Long
+        Dim full As String = Path.GetFullPath(folder)
+        Dim found As DriveInfo = Nothing
+        For Each drive As DriveInfo In DriveInfo.GetDrives()
+            If full.StartsWith(drive.Name, StringComparison.OrdinalIgnoreCase) AndAlso (found Is Nothing OrElse drive.Name.Length > found.Name.Length) Then found = drive
+        Next
+        Return found.AvailableFreeSpace \ 1073741824
+    End Function
+
+    ''' <summary>
+    ''' The number that follows label in an encoder's output, as in "sync: expecting 5000"; an empty
+    ''' string when the label is absent.
+    ''' </summary>
+    Public Function ReadData(ByVal label As String, ByVal text As String) As String
+        Return Regex.Match(text, Regex.Escape(label) & "\s*(-?[0-9]+)").Groups(1).Value
+    End Function
+
+    ''' <summary>
+    ''' Runs program through BackgroundWorker1, keeping the window responsive until it ends, and
+    ''' returns the standard output that DoWork captures. A trailing space in the name is dropped, as
+    ''' Windows does.
+    ''' </summary>
+    Public Function RunExternal(ByVal program As String, ByVal arguments As String) As String
+        Dim args As New rxargs
+        args.filename = Trim(program)
+        args.arguments = arguments
+        returnvalue = ""
+        frmMovie.BackgroundWorker1.RunWorkerAsync(args)
+        Do While frmMovie.BackgroundWorker1.IsBusy
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return returnvalue
+    End Function
+
+    Public Function IsConnectionAvailable(ByVal url As String) As Boolean
+        Try
+            Net.WebRequest.Create(url).GetResponse().Close()
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Public Function JSONRequest(ByVal url As String) As String
+        Using client As New Net.WebClient
+            client.Encoding = System.Text.Encoding.UTF8
+            Return client.DownloadString(url)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The first value of key. An answer without the key, such as the empty search
+    ''' {"resultCount":0,"results":[]}, gives "Count", which the caller reads as nothing found.
+    ''' </summary>
+    Public Function parsejson3(ByVal key As String, ByVal json As String) As String
+        Dim values As ArrayList = ParseJson(key, json)
+        If values.Count = 0 Then Return "Count"
+        Return values(0)
+    End Function
+
+    ''' <summary>
+    ''' Every value of key, at any depth; none when there is no answer yet.
+    ''' </summary>
+    Public Function ParseJson(ByVal key As String, ByVal json As String) As ArrayList
+        Dim values As New ArrayList
+        If json <> "" Then
+            For Each value As Newtonsoft.Json.Linq.JToken In Newtonsoft.Json.Linq.JToken.Parse(json).SelectTokens("$.." & key)
+                values.Add(value.ToString)
+            Next
+        End If
+        Return values
+    End Function
+
+    ''' <summary>
+    ''' The results of a TMDb search answer as clsMovie items.
+    ''' </summary>
+    Public Function newparsejson(ByVal json As String) As ArrayList
+        Return New ArrayList(Newtonsoft.Json.Linq.JObject.Parse(json)("results").ToObject(Of List(Of clsMovie))())
+    End Function
+
+    Public Sub LoadWebImageToPictureBox(ByVal box As PictureBox, ByVal url As String)
+        Try
+            box.Load(url)
+        Catch ex As Exception
+            box.Image = Nothing
+        End Try
+    End Sub
+
+    Public Sub pushover(ByVal message As String)
+        Dim values As New Specialized.NameValueCollection
+        values.Add("token", "YOUR_PUSHOVER_APP_KEY")
+        values.Add("user", "YOUR_PUSHOVER_USER_KEY")
+        values.Add("message", message)
+        Try
+            Using client As New Net.WebClient
+                client.UploadValues("http://api.pushover.net/1/messages.json", values)
+            End Using
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The title that dvdxml gives for the disc in drive, identified by the MD5 of its
+    ''' VIDEO_TS.IFO; " 0" when it knows none.
+    ''' </summary>
+    Public Function dvdxml(ByVal drive As String) As String
+        Dim discid As String = BitConverter.ToString(Security.Cryptography.MD5.Create().ComputeHash(File.ReadAllBytes(drive & "\video_ts\video_ts.ifo"))).Replace("-", "")
+        Dim doc As New XmlDocument
+        doc.Load("http://api.dvdxml.com/lookup?discid=" & discid)
+        Dim title As XmlNode = doc.SelectSingleNode("dvd/title")
+        If title Is Nothing Then Return Str(0)
+        Return title.InnerText
+    End Function
 
     Public Class clsMovie
         Public title As String

@@ -29,6 +29,7 @@ Public Class frmMovie
     End Sub
 
     Private Sub frmMovie_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        Form1_Closing(sender, e)
     End Sub
 
     Private Sub frmMovie_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -54,7 +55,7 @@ Public Class frmMovie
         End If
         watchfolder = GetSetting("Convertag", "Folders", "WatchFolder")
         movetofolder = GetSetting("Convertag", "Folders", "Moveto")
-
+        If watchfolder <> "" Then FileSystemWatcher1.Path = watchfolder
 
         watcher.Path = "c:\"
         watcher.NotifyFilter = IO.NotifyFilters.FileName
@@ -160,6 +161,7 @@ Public Class frmMovie
     End Sub
 
     Private Sub chkupdates_Click(sender As Object, e As EventArgs) Handles chkupdates.Click
+        InstallUpdateSyncWithInfo()
 
     End Sub
 

@@ -10,6 +10,7 @@ Public Class frmSettings
         ' Runs on every close path, including the window's close box.
         t.Start()
         updatetimer.Start()
+        If watchfolder <> "" Then My.Forms.frmMovie.FileSystemWatcher1.Path = watchfolder
     End Sub
 
     Private Sub frmSettings_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
