@@ -81,6 +81,7 @@ Module Subs
         frmMovie.btnCancel.Enabled = True
         frmMovie.btnCancel.Visible = True
         frmMovie.ToolStrip1.Enabled = False
+        frmMovie.FileSystemWatcher1.EnableRaisingEvents = False
 
         Dim season
         Dim Episode
@@ -1083,8 +1084,8 @@ Module Subs
 
         objTextStream.WriteLine(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
 
-        My.Application.Log.WriteEntry(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
         objTextStream.Close()
+        My.Application.Log.WriteEntry(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
 L0:
     End Sub
 
@@ -1165,6 +1166,7 @@ L0:
             .btnQuit.Enabled = True
             .btnViewLog.Enabled = True
             .ToolStrip1.Enabled = True
+            If .FileSystemWatcher1.Path <> "" Then .FileSystemWatcher1.EnableRaisingEvents = True
         End With
 
         Application.DoEvents()
@@ -1326,7 +1328,7 @@ L0:
     ''' parses; else Movie.
     ''' </summary>
     Public Function MediaType() As Integer
-        If Regex.IsMatch(filename, "\.[Ss][0-9]+[Ee][0-9]+") Then Return TVShow
+        If System.Text.RegularExpressions.Regex.IsMatch(filename, "\.[Ss][0-9]+[Ee][0-9]+") Then Return TVShow
         Return Movie
     End Function
 
@@ -1367,7 +1369,7 @@ L0:
     ''' string when the label is absent.
     ''' </summary>
     Public Function ReadData(ByVal label As String, ByVal text As String) As String
-        Return Regex.Match(text, Regex.Escape(label) & "\s*(-?[0-9]+)").Groups(1).Value
+        Return System.Text.RegularExpressions.Regex.Match(text, System.Text.RegularExpressions.Regex.Escape(label) & "\s*(-?[0-9]+)").Groups(1).Value
     End Function
 
     ''' <summary>
