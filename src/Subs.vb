@@ -784,7 +784,7 @@ Module Subs
 
             WriteLog("Moving " & filename & " to " & movetofolder & ".")
             File.Move(filename, movetofolder & "\" & Episode)
-            pushover("Converted " & mname(currentselection))
+            pushover("Converted " & If(currentselection >= 0, mname(currentselection), Episode))
             UpdateXBMC()
 
 
@@ -1332,8 +1332,12 @@ L0:
         Return Movie
     End Function
 
+    ''' <summary>
+    ''' The files under folder and its subfolders whose names match pattern without regard to case,
+    ''' as on Windows, so "*.vob" finds a DVD's VTS_01_1.VOB.
+    ''' </summary>
     Public Function Findfiletype(ByVal folder As String, ByVal pattern As String) As String()
-        Return Directory.GetFiles(folder, pattern, SearchOption.AllDirectories)
+        Return Directory.GetFiles(folder, "*", SearchOption.AllDirectories).Where(Function(found) LCase(Path.GetFileName(found)) Like LCase(pattern)).ToArray()
     End Function
 
     Public Function FileInUse(ByVal path As String) As Boolean
