@@ -1300,7 +1300,7 @@ L0:
         If My.Settings.XBMCIP <> "" Then
             WriteLog("Sending XBMC Update command.")
             Dim WebPage As Object = "http://" & My.Settings.XBMCIP & "/xbmcCmds/xbmcHttp/?parameter=XBMC.updatelibrary%28video%29&command=ExecBuiltIn"
-            If InStr(RunExternal(Currentdir & "wget", (Chr(34) & WebPage & Chr(34))), "OK") <> 0 Then
+            If InStr(RunExternal(Currentdir & "wget", ("-O - " & Chr(34) & WebPage & Chr(34))), "OK") <> 0 Then
                 WriteLog("XBMC update sent succesfully.")
             Else
                 WriteLog("XBMC Update failed")

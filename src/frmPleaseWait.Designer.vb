@@ -40,13 +40,11 @@ Partial Class frmPleaseWait
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(334, 61)
-        Me.ControlBox = False
         Me.Controls.Add(Me.lblMsg)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Name = "frmPleaseWait"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Please Wait"
-        Me.TopMost = True
         Me.ResumeLayout(False)
 
     End Sub
