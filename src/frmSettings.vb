@@ -19,12 +19,14 @@ Public Class frmSettings
 
 
     Private Sub frmSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
-        tbXBMCPass.Text() = My.Settings.XBMCPass
-        tbXBMCIP.Text() = My.Settings.XBMCIP
-        tbXBMCUser.Text = My.Settings.XBMCID
+        ' The folder boxes are filled first: a login box's TextChanged copies all three folder boxes
+        ' into the folders.
         tbDestFolder.Text() = movetofolder
         tbWatchFolder.Text() = watchfolder
         tbTempFolder.Text = tempfolder
+        tbXBMCPass.Text() = My.Settings.XBMCPass
+        tbXBMCIP.Text() = My.Settings.XBMCIP
+        tbXBMCUser.Text = My.Settings.XBMCID
         If ShowDosBox = True Then
             cbDebug.Checked() = True
         Else
