@@ -686,7 +686,7 @@ Module Subs
             xmls = xmls & "</dict></plist>"
 
 
-            Shell("wget.exe " & QuoteArg(graphicurl(currentselection)) & " -O " & QuoteArg(banner))
+            Shell("wget.exe " & QuoteArg(graphicurl(currentselection)) & " -O " & QuoteArg(banner), , True)
 
 
         End If

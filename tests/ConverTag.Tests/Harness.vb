@@ -5,10 +5,10 @@ Imports System.Threading
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' What the tests share: the working folder that holds TEMP and HOME (set by tests/run before
-''' the program's globals read them), laid out as the start command lays it (the "c:\" folder
-''' and the name-fix file), the stand-in server as HTTP proxy, the program's folders, and one
-''' UI thread on which the program's forms live and its jobs run.
+''' What the tests share: the working folder that holds TEMP, HOME and the stand-in server's
+''' catalog and records (set by tests/run before the program's globals read them), laid out as the
+''' start command lays it (the "c:\" folder and the name-fix file), the program's folders, and
+''' one UI thread on which the program's forms live and its jobs run.
 ''' </summary>
 Public Module Harness
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
@@ -36,21 +36,13 @@ Public Module Harness
             Run("mkdir", "c:\\")
             Directory.CreateDirectory(Work & "/C:/PROGRAMDATA/Convertag")
             File.Copy(ProgramDir & "nameresolve.txt", Work & "/C:/PROGRAMDATA/Convertag/nameresolve.txt")
-            File.Copy(Root & "/stubs/Services/catalog.xml", CatalogFile)
             Environment.SetEnvironmentVariable("PATH", ProgramDir & ":" & Environment.GetEnvironmentVariable("PATH"))
 
-            Dim probe As New TcpListener(IPAddress.Loopback, 0)
-            probe.Start()
-            Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-            probe.Stop()
-            Dim server As Process = Process.Start(New ProcessStartInfo("mono", Root & "/stubs/Services/bin/Release/Services.exe " & port & " " & RecordFile & " " & CatalogFile) With {.UseShellExecute = False})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
-            ProxyUrl = "http://127.0.0.1:" & port
-            Environment.SetEnvironmentVariable("http_proxy", ProxyUrl)
+            ProxyUrl = Environment.GetEnvironmentVariable("http_proxy")
             WebRequest.DefaultWebProxy = New WebProxy(ProxyUrl)
             For tries As Integer = 1 To 100
                 Try
-                    Using New TcpClient("127.0.0.1", port)
+                    Using New TcpClient("127.0.0.1", New Uri(ProxyUrl).Port)
                     End Using
                     Exit For
                 Catch ex As SocketException
