@@ -18,7 +18,7 @@ Namespace WatTmdb.V3
 
         ' The caller may append extra parameters to the query ("the matrix &year=1999"):
         ' each "&name=" starts a parameter of its own; the rest is escaped (spaces -> %20).
-        Public Shared Function EncodeQuery(query As String) As String
+        Private Shared Function EncodeQuery(query As String) As String
             Dim parts = Regex.Split(If(query, ""), "&(?=\w+=)")
             Dim sb As New StringBuilder(Uri.EscapeDataString(parts(0)))
             For i = 1 To parts.Length - 1
@@ -28,11 +28,11 @@ Namespace WatTmdb.V3
             Return sb.ToString()
         End Function
 
-        Public Function SearchMovieUrl(query As String, page As Integer) As String
+        Private Function SearchMovieUrl(query As String, page As Integer) As String
             Return Base & "search/movie?api_key=" & apiKey & "&query=" & EncodeQuery(query) & "&page=" & page
         End Function
 
-        Public Function MovieUrl(id As Object, Optional suffix As String = "") As String
+        Private Function MovieUrl(id As Object, Optional suffix As String = "") As String
             Return Base & "movie/" & Uri.EscapeDataString(CStr(id)) & suffix & "?api_key=" & apiKey
         End Function
 
