@@ -90,9 +90,9 @@ Public Class frmSettings
                     If FolderBrowserDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         savefolder = FolderBrowserDialog1.SelectedPath
                     End If
-                    SaveSetting("Convertag", "Folders", "Watchfolder", savefolder)
+                    SaveSetting("Convertag", "Folders", "WatchFolder", savefolder)
                 Loop While savefolder = "" Or savefolder = movetofolder
-                watchfolder = GetSetting("Convertag", "Folders", "Watchfolder", "")
+                watchfolder = GetSetting("Convertag", "Folders", "WatchFolder", "")
             Case "btnDestFolder"
                 Do
                     FolderBrowserDialog1.SelectedPath = movetofolder
@@ -100,8 +100,8 @@ Public Class frmSettings
                         savefolder = FolderBrowserDialog1.SelectedPath
                     End If
                 Loop While savefolder = My.Settings.WatchFolder Or savefolder = ""
-                SaveSetting("Convertag", "Folders", "moveto", savefolder)
-                movetofolder = GetSetting("Convertag", "Folders", "moveto", "")
+                SaveSetting("Convertag", "Folders", "Moveto", savefolder)
+                movetofolder = GetSetting("Convertag", "Folders", "Moveto", "")
             Case "btnTempFolder"
                 FolderBrowserDialog1.SelectedPath = tempfolder
                 ' No loop here: cancelling keeps the current temp folder, which is saved again.
