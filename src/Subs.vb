@@ -925,7 +925,7 @@ Module Subs
                             End If
                             Exit For
                         ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
-                            filename = Replace(foundFile.DirectoryName, "\VIDEO_TS", "")
+                            filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
                             filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
                             fullfilename = LCase(foundFile.Directory.ToString)
 
@@ -1334,9 +1334,10 @@ L0:
 
     ''' <summary>
     ''' The files under folder and its subfolders whose names match pattern without regard to case,
-    ''' as on Windows, so "*.vob" finds a DVD's VTS_01_1.VOB.
+    ''' as on Windows, so "*.vob" finds a DVD's VTS_01_1.VOB; none when the folder does not exist.
     ''' </summary>
     Public Function Findfiletype(ByVal folder As String, ByVal pattern As String) As String()
+        If Not Directory.Exists(folder) Then Return New String() {}
         Return Directory.GetFiles(folder, "*", SearchOption.AllDirectories).Where(Function(found) LCase(Path.GetFileName(found)) Like LCase(pattern)).ToArray()
     End Function
 
