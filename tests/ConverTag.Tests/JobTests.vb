@@ -33,6 +33,37 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Start_AnswersWithNoWatchFolderAndTheNextStartReadsTheOnePickedInSettings()
+        OnUi(Sub()
+                 Try
+                     SaveSetting("Convertag", "Folders", "WatchFolder", "")
+                     Main().Show()
+                     Assert.True(Main().Enabled)
+
+                     SettingsForm().Show()
+                     ' The folder dialog opens at the current watch folder, where the user clicks OK.
+                     watchfolder = Watch
+                     Answer("OK")
+                     Click(SettingsForm().btnWatchFolder)
+                     Dim picked As String = watchfolder
+                     Click(SettingsForm().btnOK)
+                     Main().Close()
+
+                     ConverTag.My.MyProject.Forms.frmMovie = Nothing
+                     watchfolder = ""
+                     Main().Show()
+                     Assert.Equal(picked, watchfolder)
+                     Main().Close()
+                 Finally
+                     ' Load hands the scan timer its handler: a fresh timer keeps scans out of the other tests.
+                     t = New System.Windows.Forms.Timer()
+                     SaveSetting("Convertag", "Folders", "WatchFolder", Watch)
+                     watchfolder = Watch
+                 End Try
+             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Settings_OkAndApplyKeepTheXbmcFieldsAndCancelDropsThem()
         OnUi(Sub()
                  Main()
@@ -155,15 +186,15 @@ Public Class JobTests
                  Environment.SetEnvironmentVariable("VIDEO_FORMAT", "NTSC")
                  Run("dvdauthor", "-o " & Temp & "/dvd -t " & mpeg)
                  Run("dvdauthor", "-o " & Temp & "/dvd -T")
-                 Directory.CreateDirectory(Watch & "kite/video_ts")
+                 Directory.CreateDirectory(Watch & "the paper kite 2008/video_ts")
                  For Each part As String In Directory.GetFiles(Temp & "/dvd/VIDEO_TS")
-                     File.Copy(part, Watch & "kite/video_ts/" & LCase(Path.GetFileName(part)))
+                     File.Copy(part, Watch & "the paper kite 2008/video_ts/" & LCase(Path.GetFileName(part)))
                  Next
                  Click(Main().btnForceSearch)
-                 Dim filed As String = Directory.GetFiles(Dest).Single()
-                 Assert.EndsWith(".m4v", filed)
+                 Dim filed As String = Dest & "/the paper kite 2008.m4v"
                  Assert.Contains("h264", Run("ffprobe", "-v error -show_entries stream=codec_name -of csv=p=0 """ & filed & """"))
-                 Assert.True(Directory.Exists(Watch & "kite/DONE"))
+                 Assert.Contains("""©nam"" contains: The Paper Kite", Tags(filed))
+                 Assert.True(Directory.Exists(Watch & "the paper kite 2008/DONE"))
              End Sub)
     End Sub
 
