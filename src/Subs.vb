@@ -1024,7 +1024,7 @@ Module Subs
                     End If
 
                 ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
-                    filename = Replace(foundFile.DirectoryName, "\VIDEO_TS", "")
+                    filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
                     filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
                     fullfilename = LCase(foundFile.Directory.ToString)
 

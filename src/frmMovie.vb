@@ -56,6 +56,7 @@ Public Class frmMovie
         watchfolder = GetSetting("Convertag", "Folders", "WatchFolder")
         movetofolder = GetSetting("Convertag", "Folders", "Moveto")
         If watchfolder <> "" Then FileSystemWatcher1.Path = watchfolder
+        AddHandler FileSystemWatcher1.Created, AddressOf newfile
 
         watcher.Path = "c:\"
         watcher.NotifyFilter = IO.NotifyFilters.FileName
@@ -122,7 +123,7 @@ Public Class frmMovie
         updatetimer.Start()
     End Sub
 
-    Private Sub FileSystemWatcher1_Created(sender As Object, e As FileSystemEventArgs) Handles FileSystemWatcher1.Created
+    Private Sub FileSystemWatcher1_Created(sender As Object, e As FileSystemEventArgs)
         ' Files created inside the destination folder are skipped, using a case-insensitive
         ' substring match, so finished results are not processed again.
         If InStr(UCase(e.FullPath), UCase(CStr(movetofolder))) = 0 Then
