@@ -200,11 +200,12 @@ Public Class JobTests
 
     <Fact>
     Public Sub WatchFolder_AVideoCreatedWhileRunningIsTagged()
+        SaveSetting("Convertag", "Encode", "Setting", "M4V2")
         Dim program As Process = StartProgram()
         Try
-            File.Move(MakeVideo(Temp & "/x.m4v"), Watch & "harbor.lights.s02e01.m4v")
+            File.Move(MakeVideo(Temp & "/x.mkv"), Watch & "harbor.lights.s02e01.mkv")
             For tries As Integer = 1 To 600
-                If File.Exists(Dest & "/harbor.lights.s02e01.m4v") AndAlso Not File.Exists(Watch & "harbor.lights.s02e01.m4v") Then Exit For
+                If File.Exists(Dest & "/harbor.lights.s02e01.m4v") AndAlso Not File.Exists(Watch & "harbor.lights.s02e01.mkv") Then Exit For
                 Thread.Sleep(100)
             Next
             Assert.Contains("""©nam"" contains: New Moorings", Tags(Dest & "/harbor.lights.s02e01.m4v"))
