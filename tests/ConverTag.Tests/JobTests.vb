@@ -55,7 +55,9 @@ Public Class JobTests
                      Assert.Equal(picked, watchfolder)
                      Main().Close()
                  Finally
-                     ' Load hands the scan timer its handler: a fresh timer keeps scans out of the other tests.
+                     ' Load hands the scan timer its handler: the started one is stopped and a fresh timer
+                     ' keeps scans out of the other tests.
+                     t.Stop()
                      t = New System.Windows.Forms.Timer()
                      SaveSetting("Convertag", "Folders", "WatchFolder", Watch)
                      watchfolder = Watch
