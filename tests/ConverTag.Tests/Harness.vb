@@ -131,6 +131,20 @@ Public Module Harness
         Return path
     End Function
 
+    ''' <summary>
+    ''' The running process whose program has this file name, if any. A process that ends while
+    ''' the list is read is passed over, as Mono then refuses its name.
+    ''' </summary>
+    Public Function Running(ByVal name As String) As Process
+        For Each p As Process In Process.GetProcesses()
+            Try
+                If Path.GetFileName(p.ProcessName) = name Then Return p
+            Catch ex As InvalidOperationException
+            End Try
+        Next
+        Return Nothing
+    End Function
+
     Public Function Run(ByVal program As String, ByVal arguments As String) As String
         Dim p As Process = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim output As String = p.StandardOutput.ReadToEnd()

@@ -237,7 +237,7 @@ Public Class JobTests
                  Click(Main().btnViewLog)
                  Dim viewer As Process = Nothing
                  For tries As Integer = 1 To 100
-                     viewer = Process.GetProcesses().FirstOrDefault(Function(p) Path.GetFileName(p.ProcessName) = "xedit")
+                     viewer = Running("xedit")
                      If viewer IsNot Nothing Then Exit For
                      Thread.Sleep(100)
                  Next
@@ -254,7 +254,7 @@ Public Class JobTests
                  Run("ffmpeg", "-v error -f lavfi -i testsrc=size=1280x720:rate=25 -t 60 -c:v mpeg4 """ & Watch & "harbor.lights.s01e03.mkv""")
                  Dim clicker As New System.Windows.Forms.Timer With {.Interval = 500}
                  AddHandler clicker.Tick, Sub()
-                                              If Process.GetProcesses().Any(Function(p) Path.GetFileName(p.ProcessName) = "HandBrakeCLI") Then
+                                              If Running("HandBrakeCLI") IsNot Nothing Then
                                                   clicker.Stop()
                                                   Click(Main().btnCancel)
                                               End If
