@@ -236,12 +236,15 @@ Public Class JobTests
                  WriteLog("view me")
                  Click(Main().btnViewLog)
                  Dim viewer As Process = Nothing
+                 Dim command As String = ""
+                 ' The viewer is named before its arguments are in place, so both are waited for.
                  For tries As Integer = 1 To 100
                      viewer = Running("xedit")
-                     If viewer IsNot Nothing Then Exit For
+                     If viewer IsNot Nothing Then command = File.ReadAllText("/proc/" & viewer.Id & "/cmdline")
+                     If command.Contains(LogFile) Then Exit For
                      Thread.Sleep(100)
                  Next
-                 Assert.Contains(LogFile, File.ReadAllText("/proc/" & viewer.Id & "/cmdline"))
+                 Assert.Contains(LogFile, command)
                  viewer.Kill()
              End Sub)
     End Sub
