@@ -148,6 +148,7 @@ Module Subs
             End Try
 
         End While
+        parser.Close()
 
         If File.Exists(seriesxml & "\tvshow.nfo") Then
             WriteLog((seriesxml & "\tvhsow.nfo file found"))
@@ -157,12 +158,12 @@ Module Subs
         Else
             WriteLog((seriesxml & "\tvhsow.nfo file found"))
             myXMLDoc.Load("http://www.thetvdb.com/api/GetSeries.php?seriesname=" & show)
-            seriesID = myXMLDoc.GetElementsByTagName("seriesid").Item(0).InnerText
+            seriesID = myXMLDoc.GetElementsByTagName("seriesid").Item(0)?.InnerText
             WriteLog("Series ID: " & seriesID)
-            If Err.Number Then
+            If seriesID = "" Then
 
                 Dim myNodeList As XmlNodeList
-                myNodeList = myXMLDoc.SelectNodes("Series[SeriesName=" & show & "]")
+                myNodeList = myXMLDoc.SelectNodes("Series[SeriesName=""" & show & """]")
                 Dim myNode As XmlNode
 
                 For Each myNode In myNodeList
@@ -170,6 +171,14 @@ Module Subs
                     seriesID = myNode.SelectSingleNode("SeriesID").InnerText
                 Next
             End If
+        End If
+        If seriesID = "" Then
+            WriteLog("No series found for " & show & ". Renaming " & fullfilename & " to " & fullfilename + ".failed")
+            File.Move(CType(fullfilename, String), fullfilename + ".failed")
+            checkforfailed()
+            t.Start()
+            ClearVariables()
+            Exit Sub
         End If
 
         WriteLog("Http://www.thetvdb.com/api/" & "***" & "/series/" & seriesID & "/en.xml")
@@ -221,7 +230,7 @@ Module Subs
 
         GuestStars = GuestStars + "|" + Actor
         If GuestStars <> "" Then
-            If GuestStars.IndexOf("|") = 1 Then GuestStars = GuestStars.substring(1, Len(GuestStars) - 1)
+            If GuestStars.IndexOf("|") = 0 Then GuestStars = GuestStars.substring(1, Len(GuestStars) - 1)
 
             Dim guest As Object = 0
             Do
@@ -241,7 +250,7 @@ Module Subs
 
         If Director <> "" Then
 
-            If Director.IndexOf("|") = 1 Then Director = Director.substring(1, Len(Director) - 1)
+            If Director.IndexOf("|") = 0 Then Director = Director.substring(1, Len(Director) - 1)
 
             Dim dircetor As Object = 0
             Do
@@ -265,7 +274,7 @@ Module Subs
 
         If Writer <> "" Then
 
-            If Writer.IndexOf("|") = 1 Then Writer = Writer.substring(1, Len(Writer) - 1)
+            If Writer.IndexOf("|") = 0 Then Writer = Writer.substring(1, Len(Writer) - 1)
 
             Dim writercount As Object = 0
             Do
@@ -413,7 +422,9 @@ Module Subs
             pushover("Converted " & seriesname & " Season " & season & " Episode " & Episode & " - " & EpisodeName)
             UpdateXBMC()
 
-            If ShowDosBox <> True Then
+            If convertfirst <> True Then
+                ' The source is the tagged file itself: it was moved, or stays here when the move failed.
+            ElseIf ShowDosBox <> True Then
 
                 WriteLog("Deleting" & fullfilename & ".")
                 File.Delete(CType(fullfilename, String))

@@ -123,6 +123,28 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub TvEpisode_InDebugModeIsFiledAnUnknownShowMarkedFailedAndAFailedMoveKeepsTheTaggedFile()
+        OnUi(Sub()
+                 ShowDosBox = True
+                 Try
+                     MakeVideo(Watch & "harbor.lights.s01e01.m4v")
+                     Click(Main().btnForceSearch)
+                 Finally
+                     ShowDosBox = False
+                 End Try
+                 Assert.Contains("""©nam"" contains: Low Tide", Tags(Dest & "/harbor.lights.s01e01.m4v"))
+                 MakeVideo(Watch & "unknown.show.s01e01.m4v")
+                 Click(Main().btnForceSearch)
+                 Assert.True(File.Exists(Watch & "unknown.show.s01e01.m4v.failed"))
+                 Assert.True(Main().btnRetry.Enabled)
+                 Directory.CreateDirectory(Dest & "/harbor.lights.s01e03.m4v")
+                 MakeVideo(Watch & "harbor.lights.s01e03.m4v")
+                 Click(Main().btnForceSearch)
+                 Assert.Contains("""©nam"" contains: Foghorn", Tags(Watch & "harbor.lights.s01e03.m4v"))
+             End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TvEpisode_MkvIsConvertedWithItsSubtitlesAndTheSeriesTakenFromTvshowNfo()
         OnUi(Sub()
                  SaveSetting("Convertag", "Encode", "Setting", "MKV")
