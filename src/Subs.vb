@@ -515,6 +515,7 @@ Module Subs
             i = 0
             Dim count As Object = 0
             count = CType(finalstring.results, Object).Count
+            Dim matches As Object = finalstring.results
 
             If count = 0 Or MovieName = "DVD VIDEO" Then
                 If MovieName = "" Then Exit Sub
@@ -523,13 +524,14 @@ Module Subs
                 chosenArray2 = CType(ParseJson("poster_path", result), ArrayList)
                 chosenArray = CType(newparsejson(result), ArrayList)
                 count = chosenArray.Count
+                matches = chosenArray
 
             End If
 
-            For i = 0 To finalstring.total_results - 1
-                mname(i) = finalstring.results(i).original_title
-                released(i) = finalstring.results(i).release_date
-                id(i) = finalstring.results(i).ID
+            For i = 0 To count - 1
+                mname(i) = matches(i).original_title
+                released(i) = matches(i).release_date
+                id(i) = matches(i).ID
                 Dim output2 = tmdb.getmovieinfo(id(i))
                 overview(i) = output2.overview
 
@@ -537,7 +539,7 @@ Module Subs
                 frmMovie.lbMovies.Items.Add(mname(i))
                 Dim posterfound As Object = False
                 Try
-                    graphicurl(i) = "http://image.tmdb.org/t/p/original" & finalstring.results(i).poster_path
+                    graphicurl(i) = "http://image.tmdb.org/t/p/original" & matches(i).poster_path
                 Catch ex As Exception
 
                 End Try
@@ -615,7 +617,7 @@ Module Subs
         PleaseWait("Converting. This may take several hours.")
         Dim moviegenre As Object
         Dim waittask As New Task(Sub() PleaseWait("Converting. This may take several hours."))
-        waittask.Start()
+        waittask.RunSynchronously()
         waittask.Wait()
 
         Dim urlx As Object
@@ -799,7 +801,7 @@ Module Subs
             UpdateXBMC()
 
 
-            If dvd <> True Then
+            If dvd <> True And convertfirst = True Then
                 WriteLog("Cleanup - Deleting " & fullfilename & ".")
 
                 If ShowDosBox = True Then
@@ -1154,14 +1156,14 @@ L0:
         dvd = Nothing
         genre = Nothing
         cancelled = Nothing
-        overview(100) = Nothing
-        mname(100) = Nothing
-        id(100) = Nothing
-        longoverview(100) = Nothing
-        graphicurl(100) = Nothing
-        rating(100) = Nothing
+        ReDim overview(100)
+        ReDim mname(100)
+        ReDim id(100)
+        ReDim longoverview(100)
+        ReDim graphicurl(100)
+        ReDim rating(100)
         convertfirst = Nothing
-        released(100) = Nothing
+        ReDim released(100)
         fullfilename = Nothing
         filename = Nothing
         frmMovie.lblDate.Text = Nothing

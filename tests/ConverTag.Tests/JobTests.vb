@@ -164,25 +164,34 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Movie_ByTitleAndYearByImdbIdAndUnknownAreFiled()
+    Public Sub Movie_ByTitleAndYearByImdbIdByTitleAloneAndUnknownAreFiledInDebugMode()
         OnUi(Sub()
                  SaveSetting("Convertag", "Encode", "Setting", "M4V2")
                  SetCmdLine()
-                 MakeVideo(Watch & "lantern road 1987.m4v")
-                 MakeVideo(Watch & "lantern road imdb[tt9100002].m4v")
-                 MakeVideo(Watch & "unheard of film 2001.m4v")
-                 For Each video As String In {"lantern road 1987.m4v", "lantern road imdb[tt9100002].m4v", "unheard of film 2001.m4v"}
-                     Click(Main().btnForceSearch)
-                     Assert.False(File.Exists(Watch & video))
-                 Next
+                 Dim videos As String() = {"lantern road 1987.m4v", "lantern road imdb[tt9100002].m4v", "lantern road.m4v", "the quiet orchard 2011.m4v", "unheard of film 2001.m4v"}
+                 ShowDosBox = True
+                 Try
+                     For Each video As String In videos
+                         MakeVideo(Watch & video)
+                     Next
+                     For Each video As String In videos
+                         Click(Main().btnForceSearch)
+                         Assert.False(File.Exists(Watch & video))
+                     Next
+                 Finally
+                     ShowDosBox = False
+                 End Try
                  Dim byYear As String = Tags(Dest & "/lantern road 1987.m4v")
                  Assert.Contains("""©day"" contains: 1987-10-16", byYear)
                  Assert.Contains("""©gen"" contains: Drama", byYear)
                  Assert.Contains("<string>Harlan Pike</string>", byYear)
                  Assert.Contains("""covr"" contains: 1 piece of artwork", byYear)
                  Assert.Contains("""©day"" contains: 2015-05-22", Tags(Dest & "/lantern road imdb[tt9100002].m4v"))
+                 Assert.Contains("""©day"" contains: 1987-10-16", Tags(Dest & "/lantern road.m4v"))
+                 ' The film before it has a US rating; this one has none.
+                 Assert.DoesNotContain("iTunEXTC", Tags(Dest & "/the quiet orchard 2011.m4v"))
                  Assert.DoesNotContain("©nam", Tags(Dest & "/unheard of film 2001.m4v"))
-                 Assert.Equal({"Converted Lantern Road", "Converted Lantern Road", "Converted unheard of film 2001.m4v"}, Records("pushover"))
+                 Assert.Equal({"Converted Lantern Road", "Converted Lantern Road", "Converted Lantern Road", "Converted The Quiet Orchard", "Converted unheard of film 2001.m4v"}, Records("pushover"))
              End Sub)
     End Sub
 
