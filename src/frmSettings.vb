@@ -99,7 +99,7 @@ Public Class frmSettings
                     If FolderBrowserDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         savefolder = FolderBrowserDialog1.SelectedPath
                     End If
-                Loop While savefolder = My.Settings.WatchFolder Or savefolder = ""
+                Loop While savefolder = watchfolder Or savefolder = ""
                 SaveSetting("Convertag", "Folders", "Moveto", savefolder)
                 movetofolder = GetSetting("Convertag", "Folders", "Moveto", "")
             Case "btnTempFolder"

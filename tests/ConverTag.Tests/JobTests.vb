@@ -66,10 +66,23 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Settings_OkAndApplyKeepTheXbmcFieldsAndCancelDropsThem()
+    Public Sub Settings_RefuseTheWatchFolderAsDestinationOkAndApplyKeepTheXbmcFieldsAndCancelDropsThem()
         OnUi(Sub()
                  Main()
                  SettingsForm().Show()
+                 ' The destination dialog opens at the watch folder, where the user clicks OK; asked
+                 ' again, the user picks the destination.
+                 movetofolder = watchfolder
+                 Dim first As System.Windows.Forms.Timer = Answer("OK"), second As System.Windows.Forms.Timer = Nothing
+                 AddHandler first.Tick, Sub()
+                                            If Not first.Enabled AndAlso second Is Nothing Then
+                                                movetofolder = Dest
+                                                second = Answer("OK")
+                                            End If
+                                        End Sub
+                 Click(SettingsForm().btnDestFolder)
+                 second.Stop()
+                 Assert.Equal(Dest, movetofolder)
                  SettingsForm().tbXBMCIP.Text = "xbmc.test:8080"
                  SettingsForm().tbXBMCUser.Text = "viewer"
                  Click(SettingsForm().btnApply)
