@@ -218,11 +218,12 @@ Public Class frmMovie
         ' AboveNormal priority.
         If InStr(LCase(e.Argument.filename), "handbrakecli") = 0 And InStr(LCase(e.Argument.filename), "ffmpeg") = 0 And InStr(LCase(e.Argument.filename), "ffprobe") = 0 Then
             psi.RedirectStandardOutput = True
-            Dim stdOutput As String
+            Dim stdOutput As Task(Of String)
             p.StartInfo = psi
             p.Start()
             p.PriorityClass = ProcessPriorityClass.Normal
-            stdOutput = p.StandardOutput.ReadToEnd()
+            ' Read while standard error is read below, so that neither pipe fills and stalls the child.
+            stdOutput = p.StandardOutput.ReadToEndAsync()
             myreturn = stdOutput
         Else
             p.StartInfo = psi
@@ -281,9 +282,10 @@ Public Class frmMovie
                 pushover(filename & " failed to encode. Here is the log file:" & vbCrLf & vbCrLf & stdError)
             End If
         Else
-            returnvalue = myreturn
+            returnvalue = myreturn.Result
         End If
         p.WaitForExit()
+        p.Close()
         BackgroundWorker1.ReportProgress(1, returnvalue)
     End Sub
 

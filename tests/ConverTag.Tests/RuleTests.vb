@@ -1,7 +1,7 @@
 ''' <summary>
-''' The rules that the jobs rest on: which file is a TV show, when an encoder run succeeded, the
-''' log's roll-over, the encoder each format picks, the iTunes answer with no artwork, and the
-''' files that a scan leaves alone.
+''' The rules that the jobs rest on: which file is a TV show, when an encoder run succeeded, a
+''' program's output however much it writes to standard error, the log's roll-over, the encoder
+''' each format picks, the iTunes answer with no artwork, and the files that a scan leaves alone.
 ''' </summary>
 Public Class RuleTests
 
@@ -36,6 +36,14 @@ Public Class RuleTests
                  Assert.Equal(expected, success)
                  Assert.Equal(output, File.ReadAllText(Temp & "/video.mkv.log"))
                  Assert.Equal(If(expected, 0, 1), Records("pushover").Length)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RunExternal_ReturnsTheOutputOfAProgramThatWritesMuchToStandardError()
+        OnUi(Sub()
+                 ' A program left waiting on a full error pipe is stopped by timeout after 10 s, with no output.
+                 Assert.Equal("done" & vbLf, RunExternal("timeout", "10 sh -c ""head -c 200000 /dev/zero >&2; echo done"""))
              End Sub)
     End Sub
 
