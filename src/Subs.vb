@@ -862,7 +862,7 @@ Module Subs
     End Sub
 
     Public Sub handbrake()
-        Process.Start(CType(Currentdir & Handbrakev, String), ("-i " & fullfilename & " -o """ & Currentdir & filename & ".m4v""" & " --main-feature --preset=AppleTV"))
+        Process.Start(CType(Handbrakev, String), ("-i """ & fullfilename & """ -o """ & Currentdir & filename & ".m4v""" & " --main-feature --preset=AppleTV"))
     End Sub
 
 
