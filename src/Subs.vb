@@ -13,7 +13,7 @@ Module Subs
         If frmMovie.OpenFileDialog1.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             fullfilename = frmMovie.OpenFileDialog1.FileName
             filename = frmMovie.OpenFileDialog1.SafeFileName
-            If MediaType() = 1 Then
+            If MediaType() = TVShow Then
                 tagtvShow()
             Else
                 tagmovie()
@@ -920,7 +920,7 @@ Module Subs
 
                             workingfolder = tempfolder & "\"
 
-                            If MediaType() = 1 Then
+                            If MediaType() = TVShow Then
                                 WriteLog(filename & " is a TV show.")
                                 frmPleaseWait.Close()
                                 frmMovie.Enabled = True
@@ -1022,7 +1022,7 @@ Module Subs
                     Loop
 
                     workingfolder = tempfolder & "\"
-                    If MediaType() = 1 Then
+                    If MediaType() = TVShow Then
                         WriteLog(filename & " is a TV show.")
                         frmPleaseWait.Close()
                         frmMovie.Enabled = True
@@ -1087,7 +1087,7 @@ Module Subs
 
         iLogSize = GetLogSize(CType(sLogFile, String))
 
-        If iLogSize > 2000000 Then
+        If iLogSize > MaxLogSize Then
             objFSO.CopyFile(sLogFile, sLogPath & (Now.Month.ToString) & (Now.Day.ToString) & (Now.Year.ToString) & ".log", True)
             objTextStream = Nothing
             objFSO.DeleteFile(sLogFile)

@@ -131,7 +131,7 @@ Public Class frmMovie
             ' Everything up to the first backslash of the relative name is dropped. For example,
             ' "Show\ep1.mkv" becomes "ep1.mkv", and a name with no backslash is kept whole.
             filename = Mid(e.Name, InStr(e.Name, "\") + 1, Len(e.Name))
-            If MediaType() = 1 Then
+            If MediaType() = TVShow Then
                 tagtvShow()
             Else
                 tagmovie()
