@@ -20,7 +20,7 @@ Module Globals
     Friend queuelist As New Queue
     Public MOVIEAPIKEY As Object = "YOUR_TMDB_API_KEY"
     Public TVPoster As Object = True
-    Public ShowDosBox As Object = False
+    Public DebugMode As Object = False
     ''' <summary>
     ''' The "\Convertag" part is a file stem, not a folder, so the log is %TEMP%\logs\Convertag.log.
     ''' </summary>

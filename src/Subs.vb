@@ -99,12 +99,12 @@ Module Subs
 
         Dim myXMLDoc As XmlDocument
         Dim apikey, seriesname, seriesid, xmlurl, episodexml, firstaired, episodeid As Object
-        Dim seriesxml, genrexml, contentxml, networkxml, overviewxml As Object
+        Dim seriesfolder, genrexml, contentxml, networkxml, overviewxml As Object
 
         myXMLDoc = New XmlDocument
         apikey = "YOUR_TVDB_API_KEY" 'API Key from thetvdb.com
 
-        seriesxml = System.IO.Directory.GetParent(System.IO.Directory.GetParent(outputfile).ToString).ToString
+        seriesfolder = System.IO.Directory.GetParent(System.IO.Directory.GetParent(outputfile).ToString).ToString
         frmMovie.Refresh()
         genrexml = ""
         Dim pattern As Regex = New Regex("(.*)(?:\.)[Ss]([0-9]*)[Ee]([0-9]*)")
@@ -150,13 +150,13 @@ Module Subs
         End While
         parser.Close()
 
-        If File.Exists(seriesxml & "\tvshow.nfo") Then
-            WriteLog((seriesxml & "\tvhsow.nfo file found"))
-            myXMLDoc.Load(seriesxml & "\tvshow.nfo")
+        If File.Exists(seriesfolder & "\tvshow.nfo") Then
+            WriteLog((seriesfolder & "\tvhsow.nfo file found"))
+            myXMLDoc.Load(seriesfolder & "\tvshow.nfo")
             seriesID = myXMLDoc.GetElementsByTagName("id").Item(0).InnerText
             WriteLog("Series ID: " & seriesID)
         Else
-            WriteLog((seriesxml & "\tvhsow.nfo file found"))
+            WriteLog((seriesfolder & "\tvhsow.nfo file found"))
             myXMLDoc.Load("http://www.thetvdb.com/api/GetSeries.php?seriesname=" & show)
             seriesID = myXMLDoc.GetElementsByTagName("seriesid").Item(0)?.InnerText
             WriteLog("Series ID: " & seriesID)
@@ -252,21 +252,21 @@ Module Subs
 
             If Director.IndexOf("|") = 0 Then Director = Director.substring(1, Len(Director) - 1)
 
-            Dim dircetor As Object = 0
+            Dim directorcount As Object = 0
             Do
-                ReDim Preserve Directors(dircetor)
+                ReDim Preserve Directors(directorcount)
                 If InStr(Director, "|") = 0 Then
-                    Directors(dircetor) = Director
+                    Directors(directorcount) = Director
                 Else
-                    Directors(dircetor) = Director.substring(0, Director.IndexOf("|"))
-                    Director = Director.substring(InStr(Director, "|"), Len(Director) - Len(Directors(dircetor)) - 1)
+                    Directors(directorcount) = Director.substring(0, Director.IndexOf("|"))
+                    Director = Director.substring(InStr(Director, "|"), Len(Director) - Len(Directors(directorcount)) - 1)
                 End If
-                dircetor += 1
+                directorcount += 1
             Loop While Director.IndexOf("|") > 0
 
             XML = XML & "<key>directors</key><array>"
-            For Each direct As Object In Directors
-                XML = XML & ("<dict><key>name</key><string>" & direct & "</string></dict>")
+            For Each directorname As Object In Directors
+                XML = XML & ("<dict><key>name</key><string>" & directorname & "</string></dict>")
             Next
             XML = XML & "</array>"
 
@@ -289,8 +289,8 @@ Module Subs
             Loop While Writer.IndexOf("|") > 0
 
             XML = XML & "<key>screenwriters</key><array>"
-            For Each writr As Object In Writers
-                XML = XML & ("<dict><key>name</key><string>" & writr & "</string></dict>")
+            For Each writername As Object In Writers
+                XML = XML & ("<dict><key>name</key><string>" & writername & "</string></dict>")
             Next
             XML = XML & "</array>"
         End If
@@ -424,7 +424,7 @@ Module Subs
 
             If convertfirst <> True Then
                 ' The source is the tagged file itself: it was moved, or stays here when the move failed.
-            ElseIf ShowDosBox <> True Then
+            ElseIf DebugMode <> True Then
 
                 WriteLog("Deleting" & fullfilename & ".")
                 File.Delete(CType(fullfilename, String))
@@ -487,25 +487,25 @@ Module Subs
         Dim tmdb As Object = New Tmdb(CType(MOVIEAPIKEY, String))
 
         If InStr(MovieName, "imdb[") Then
-            Dim start = Mid(MovieName, InStr(MovieName, "imdb["))
-            start = Replace(start, "imdb[", "")
-            Dim output = start.ToString.IndexOf("]")
-            start = Left(start, start.ToString.IndexOf("]"))
-            result = JSONRequest("http://api.themoviedb.org/3/movie/" & start & "?api_key=" & MOVIEAPIKEY & "&LANGUAGE=EN")
+            Dim imdbid = Mid(MovieName, InStr(MovieName, "imdb["))
+            imdbid = Replace(imdbid, "imdb[", "")
+            Dim output = imdbid.ToString.IndexOf("]")
+            imdbid = Left(imdbid, imdbid.ToString.IndexOf("]"))
+            result = JSONRequest("http://api.themoviedb.org/3/movie/" & imdbid & "?api_key=" & MOVIEAPIKEY & "&LANGUAGE=EN")
 
 
-            Dim output2 = tmdb.getmoviebyimdb(start)
+            Dim movieinfo = tmdb.getmoviebyimdb(imdbid)
 
-            overview(0) = output2.Overview
-            mname(0) = output2.title
-            released(0) = output2.release_date
+            overview(0) = movieinfo.Overview
+            mname(0) = movieinfo.title
+            released(0) = movieinfo.release_date
 
-            id(0) = output2.id
+            id(0) = movieinfo.id
             frmMovie.lbMovies.Items.Add(mname(0))
-            graphicurl(0) = "http://image.tmdb.org/t/p/original" & output2.poster_path
+            graphicurl(0) = "http://image.tmdb.org/t/p/original" & movieinfo.poster_path
             i = 1
         Else
-            Dim finalstring As Object = tmdb.searchmovie(Mid(CType(MovieName, String), 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
+            Dim searchresult As Object = tmdb.searchmovie(Mid(CType(MovieName, String), 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
 
             i = 0
 
@@ -514,8 +514,8 @@ Module Subs
 
             i = 0
             Dim count As Object = 0
-            count = CType(finalstring.results, Object).Count
-            Dim matches As Object = finalstring.results
+            count = CType(searchresult.results, Object).Count
+            Dim matches As Object = searchresult.results
 
             If count = 0 Or MovieName = "DVD VIDEO" Then
                 If MovieName = "" Then Exit Sub
@@ -532,8 +532,8 @@ Module Subs
                 mname(i) = matches(i).original_title
                 released(i) = matches(i).release_date
                 id(i) = matches(i).ID
-                Dim output2 = tmdb.getmovieinfo(id(i))
-                overview(i) = output2.overview
+                Dim movieinfo = tmdb.getmovieinfo(id(i))
+                overview(i) = movieinfo.overview
 
 
                 frmMovie.lbMovies.Items.Add(mname(i))
@@ -645,25 +645,25 @@ Module Subs
 
             WriteLog("http://api.themoviedb.org/3/movie/" & id(currentselection) & "?api_key=" & "***" & "&language=en")
             tmdb = New WatTmdb.V3.Tmdb(CType(MOVIEAPIKEY, String))
-            Dim output = tmdb.getmovieinfo(CType(id(currentselection), String))
+            Dim movieinfo = tmdb.getmovieinfo(CType(id(currentselection), String))
             urlx = CType(graphicurl(currentselection), Object)
 
             Try
-                moviegenre = output.genres(0).name
+                moviegenre = movieinfo.genres(0).name
             Catch ex As Exception
 
             End Try
 
 
-            longoverview(currentselection) = CType(output.overview, Object)
+            longoverview(currentselection) = CType(movieinfo.overview, Object)
             overview(currentselection) = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), InStrRev(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), ".", -1))
 
             If overview(currentselection) = "" Then overview(currentselection) = Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255)
 
 
-            Dim output2 = tmdb.getmoviereleases(CType(id(currentselection), String))
+            Dim releases = tmdb.getmoviereleases(CType(id(currentselection), String))
 
-            For Each country As Object In output2.countries
+            For Each country As Object In releases.countries
                 If country.iso_3166_1 = "US" Then
                     rating(currentselection) = CType(country.certification, Object)
                     Exit For
@@ -705,7 +705,7 @@ Module Subs
         End If
 
         filename = CheckAndClean(filename)
-        Dim Episode = filename
+        Dim moviefilename = filename
 
         If convertfirst = True Then
             filename = workingfolder + filename
@@ -796,15 +796,15 @@ Module Subs
             End If
 
             WriteLog("Moving " & filename & " to " & movetofolder & ".")
-            File.Move(filename, movetofolder & "\" & Episode)
-            pushover("Converted " & If(currentselection >= 0, mname(currentselection), Episode))
+            File.Move(filename, movetofolder & "\" & moviefilename)
+            pushover("Converted " & If(currentselection >= 0, mname(currentselection), moviefilename))
             UpdateXBMC()
 
 
             If dvd <> True And convertfirst = True Then
                 WriteLog("Cleanup - Deleting " & fullfilename & ".")
 
-                If ShowDosBox = True Then
+                If DebugMode = True Then
                     File.Move(fullfilename, fullfilename + ".done")
                 Else
                     File.Delete(fullfilename)
@@ -897,7 +897,7 @@ Module Subs
                     allFiles.Sort()
                     checkforfailed()
 
-                    Dim tempdesc As Object
+                    Dim discpos As Object
 
                     Dim CurrentFile As Object
                     For CurrentFile = 0 To allFiles.Count - 1
@@ -906,8 +906,8 @@ Module Subs
 
 
                         Extension = Path.GetExtension(CType(allFiles(CType(CurrentFile, Integer)), String))
-                        tempdesc = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
-                        If tempdesc = 0 Then tempdesc = InStr(foundFile.DirectoryName, "BDMV")
+                        discpos = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
+                        If discpos = 0 Then discpos = InStr(foundFile.DirectoryName, "BDMV")
 
                         If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(UCase(allFiles(CType(CurrentFile, Integer))), UCase(movetofolder)) = 0 And Not FileInUse(CType(allFiles(CType(CurrentFile, Integer)), String)) And InStr(Replace(CType(allFiles(CInt(CurrentFile)), String), watchfolder, ""), "fix.mkv", CompareMethod.Text) = 0 Then
                             fullfilename = LCase(allFiles(CType(CurrentFile, Integer)))
@@ -937,7 +937,7 @@ Module Subs
 
                             End If
                             Exit For
-                        ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
+                        ElseIf discpos > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
                             filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
                             filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
                             fullfilename = LCase(foundFile.Directory.ToString)
@@ -1002,15 +1002,15 @@ Module Subs
 
                 Dim foundFile As New IO.FileInfo(e.FullPath)
                 Extension = Path.GetExtension(e.FullPath)
-                Dim tempdesc As Object
+                Dim discpos As Object
 
-                tempdesc = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
+                discpos = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
 
-                If tempdesc = 0 Then tempdesc = InStr(foundFile.DirectoryName, "BDMV")
+                If discpos = 0 Then discpos = InStr(foundFile.DirectoryName, "BDMV")
 
-                Dim tempdesc2 As String = UCase(e.FullPath)
+                Dim upperpath As String = UCase(e.FullPath)
 
-                If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(tempdesc2, UCase(movetofolder)) = 0 And Not FileInUse(e.FullPath) Then
+                If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(upperpath, UCase(movetofolder)) = 0 And Not FileInUse(e.FullPath) Then
 
                     fullfilename = LCase(e.FullPath)
                     filename = Replace(CType(fullfilename, String), watchfolder, "")
@@ -1036,7 +1036,7 @@ Module Subs
                         tagmovie()
                     End If
 
-                ElseIf tempdesc > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
+                ElseIf discpos > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
                     filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
                     filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
                     fullfilename = LCase(foundFile.Directory.ToString)
@@ -1074,7 +1074,7 @@ Module Subs
     End Sub
 
     Public Sub WriteLog(ByVal sLogEntry As String)
-        On Error GoTo L0
+        On Error GoTo LogEnd
 
         Dim objFSO As Object
         Dim objTextStream As Object
@@ -1099,7 +1099,7 @@ Module Subs
 
         objTextStream.Close()
         My.Application.Log.WriteEntry(Microsoft.VisualBasic.vbNewLine & Now & vbTab & sLogEntry & Microsoft.VisualBasic.vbNewLine)
-L0:
+LogEnd:
     End Sub
 
     Public Sub SetCmdLine()

@@ -27,7 +27,7 @@ Public Class frmSettings
         tbXBMCPass.Text() = My.Settings.XBMCPass
         tbXBMCIP.Text() = My.Settings.XBMCIP
         tbXBMCUser.Text = My.Settings.XBMCID
-        If ShowDosBox = True Then
+        If DebugMode = True Then
             cbDebug.Checked() = True
         Else
             cbDebug.Checked() = False
@@ -141,9 +141,9 @@ Public Class frmSettings
 
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles cbDebug.CheckedChanged
         If cbDebug.Checked Then
-            ShowDosBox = True
+            DebugMode = True
         Else
-            ShowDosBox = False
+            DebugMode = False
         End If
         enablebuttons()
     End Sub

@@ -138,12 +138,12 @@ Public Class JobTests
     <Fact>
     Public Sub TvEpisode_InDebugModeIsFiledAnUnknownShowMarkedFailedAndAFailedMoveKeepsTheTaggedFile()
         OnUi(Sub()
-                 ShowDosBox = True
+                 DebugMode = True
                  Try
                      MakeVideo(Watch & "harbor.lights.s01e01.m4v")
                      Click(Main().btnForceSearch)
                  Finally
-                     ShowDosBox = False
+                     DebugMode = False
                  End Try
                  Assert.Contains("""©nam"" contains: Low Tide", Tags(Dest & "/harbor.lights.s01e01.m4v"))
                  MakeVideo(Watch & "unknown.show.s01e01.m4v")
@@ -182,7 +182,7 @@ Public Class JobTests
                  SaveSetting("Convertag", "Encode", "Setting", "M4V2")
                  SetCmdLine()
                  Dim videos As String() = {"lantern road 1987.m4v", "lantern road imdb[tt9100002].m4v", "lantern road.m4v", "the quiet orchard 2011.m4v", "unheard of film 2001.m4v"}
-                 ShowDosBox = True
+                 DebugMode = True
                  Try
                      For Each video As String In videos
                          MakeVideo(Watch & video)
@@ -192,7 +192,7 @@ Public Class JobTests
                          Assert.False(File.Exists(Watch & video))
                      Next
                  Finally
-                     ShowDosBox = False
+                     DebugMode = False
                  End Try
                  Dim byYear As String = Tags(Dest & "/lantern road 1987.m4v")
                  Assert.Contains("""©day"" contains: 1987-10-16", byYear)
