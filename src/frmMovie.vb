@@ -23,7 +23,7 @@ Public Class frmMovie
 
     End Sub
 
-    Public Sub Button1_Click(sender As Object, e As EventArgs) Handles btnWriteTags.Click
+    Public Sub btnWriteTags_Click(sender As Object, e As EventArgs) Handles btnWriteTags.Click
         Verified()
         ClearVariables()
     End Sub
@@ -106,7 +106,7 @@ Public Class frmMovie
     End Sub
 
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnQuit.Click
+    Private Sub btnQuit_Click(sender As Object, e As EventArgs) Handles btnQuit.Click
         Close()
 
 
@@ -140,7 +140,7 @@ Public Class frmMovie
         End If
     End Sub
 
-    Private Sub ToolStripLabel1_Click(sender As Object, e As EventArgs) Handles tbCheckDVD.Click
+    Private Sub tbCheckDVD_Click(sender As Object, e As EventArgs) Handles tbCheckDVD.Click
         ' Both online services must answer before the optical drives are checked.
         If (IsConnectionAvailable("http://api.dvdxml.com/") And IsConnectionAvailable("http://api.themoviedb.org")) Then
             CheckOptical()
@@ -156,7 +156,7 @@ Public Class frmMovie
 
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles btnViewLog.Click
+    Private Sub btnViewLog_Click(sender As Object, e As EventArgs) Handles btnViewLog.Click
         Shell("notepad.exe " & ControlChars.Quote & sLogFile & ControlChars.Quote, AppWinStyle.NormalFocus)
 
     End Sub
@@ -176,7 +176,7 @@ Public Class frmMovie
         ResetFails()
     End Sub
 
-    Public Sub Button1_Click_1(sender As Object, e As EventArgs) Handles btnForceSearch.Click
+    Public Sub btnForceSearch_Click(sender As Object, e As EventArgs) Handles btnForceSearch.Click
         btnWriteTags.Enabled = False
         ShowFolders()
     End Sub

@@ -54,7 +54,7 @@ Public Class frmSettings
     ''' Folder boxes update on Leave, login boxes on every keystroke; the login values are saved
     ''' only by OK or Apply.
     ''' </summary>
-    Private Sub tbDestFolder_TextChanged(sender As Object, e As EventArgs) Handles tbDestFolder.Leave, _
+    Private Sub Fields_Changed(sender As Object, e As EventArgs) Handles tbDestFolder.Leave, _
         tbTempFolder.Leave, _
         tbWatchFolder.Leave, _
         tbXBMCIP.TextChanged, tbXBMCPass.TextChanged, tbXBMCUser.TextChanged
@@ -64,7 +64,7 @@ Public Class frmSettings
         enablebuttons()
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles rbMKV.CheckedChanged, rbM4V.CheckedChanged, rbm4v2.CheckedChanged
+    Private Sub rbFormat_CheckedChanged(sender As Object, e As EventArgs) Handles rbMKV.CheckedChanged, rbM4V.CheckedChanged, rbm4v2.CheckedChanged
         If rbMKV.Checked Then
             ' The format is written to the registry as soon as a button changes, so Cancel does
             ' not undo it.
@@ -77,7 +77,7 @@ Public Class frmSettings
         enablebuttons()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnDestFolder.Click, btnWatchFolder.Click, btnTempFolder.Click
+    Private Sub FolderButton_Click(sender As Object, e As EventArgs) Handles btnDestFolder.Click, btnWatchFolder.Click, btnTempFolder.Click
         Dim savefolder As Object = ""
         ' Branches on the control's Name, so renaming any of these buttons silently skips its
         ' case.
@@ -113,7 +113,7 @@ Public Class frmSettings
         tbWatchFolder.Text() = watchfolder
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         My.Settings.XBMCID = tbXBMCUser.Text
         My.Settings.XBMCIP = tbXBMCIP.Text
         My.Settings.XBMCPass = tbXBMCPass.Text
@@ -122,7 +122,7 @@ Public Class frmSettings
         Me.Close()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         ' Reload only discards unsaved My.Settings edits such as the login fields; folder, format
         ' and debug choices are held elsewhere and stay as changed.
         My.Settings.Reload()
@@ -130,7 +130,7 @@ Public Class frmSettings
         Me.Close()
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles btnApply.Click
+    Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
         My.Settings.XBMCID = tbXBMCUser.Text
         My.Settings.XBMCIP = tbXBMCIP.Text
         My.Settings.XBMCPass = tbXBMCPass.Text
@@ -139,7 +139,7 @@ Public Class frmSettings
     End Sub
 
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles cbDebug.CheckedChanged
+    Private Sub cbDebug_CheckedChanged(sender As Object, e As EventArgs) Handles cbDebug.CheckedChanged
         If cbDebug.Checked Then
             DebugMode = True
         Else
