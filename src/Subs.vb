@@ -109,7 +109,7 @@ Module Subs
         genrexml = ""
         Dim pattern As Regex = New Regex("(.*)(?:\.)[Ss]([0-9]*)[Ee]([0-9]*)")
         Dim match As Match = pattern.Match(filename)
-        Dim show = CType(match.Groups(1).Value, String)
+        Dim show = match.Groups(1).Value
 
         season = match.Groups(2).Value.ToString.TrimStart("0"c)
         If season = "" Then season = "0"
@@ -174,7 +174,7 @@ Module Subs
         End If
         If seriesID = "" Then
             WriteLog("No series found for " & show & ". Renaming " & fullfilename & " to " & fullfilename + ".failed")
-            File.Move(CType(fullfilename, String), fullfilename + ".failed")
+            File.Move(fullfilename, fullfilename + ".failed")
             checkforfailed()
             t.Start()
             ClearVariables()
@@ -299,8 +299,8 @@ Module Subs
 
         overviewxml = TVOverview
 
-        TVOverview = Left(Left(CType(overviewxml, String), 255), InStrRev(Left(CType(overviewxml, String), 255), ".", -1))
-        If TVOverview = "" Then TVOverview = Left(CType(overviewxml, String), 255)
+        TVOverview = Left(Left(overviewxml, 255), InStrRev(Left(overviewxml, 255), ".", -1))
+        If TVOverview = "" Then TVOverview = Left(overviewxml, 255)
 
 
         Dim result As String = JSONRequest("http://ax.itunes.apple.com/WebObjects/MZStoreServices.woa/wa/wsSearch?term=" & show & " " & season & "&entity=tvSeason&limit=1")
@@ -323,16 +323,16 @@ Module Subs
 
 
         banner = Currentdir & seriesID & season & ".jpg"
-        If File.Exists(CType(banner, String)) Then File.Delete(CType(banner, String))
+        If File.Exists(banner) Then File.Delete(banner)
         RunExternal((Currentdir & "wget.exe"), (QuoteArg(TVGraphicURL) & " -O " & QuoteArg(banner)))
 
-        Dim fi As New FileInfo(CType(banner, String))
+        Dim fi As New FileInfo(banner)
         If fi.Length < 600 Then
             TVGraphicURL = "http://www.thetvdb.com/banners/posters/" & seriesID & "-1.jpg"
             banner = Currentdir & seriesID & season & ".jpg"
             If File.Exists(banner) Then File.Delete(banner)
             RunExternal((Currentdir & "wget.exe "), (QuoteArg(TVGraphicURL) & " -O " & QuoteArg(banner)))
-            fi = New FileInfo(CType(banner, String))
+            fi = New FileInfo(banner)
             If fi.Length < 600 Then banner = ""
         End If
 
@@ -377,7 +377,7 @@ Module Subs
                 WriteLog("Renaming " & fullfilename & " to " & fullfilename + ".failed")
                 Try
                     If File.Exists(fullfilename + ".failed") Then File.Delete(fullfilename + ".failed")
-                    File.Move(CType(fullfilename, String), fullfilename + ".failed")
+                    File.Move(fullfilename, fullfilename + ".failed")
                 Catch ex As Exception
                     WriteLog("Unable to mark as failed. " & ex.ToString)
                 End Try
@@ -427,10 +427,10 @@ Module Subs
             ElseIf DebugMode <> True Then
 
                 WriteLog("Deleting" & fullfilename & ".")
-                File.Delete(CType(fullfilename, String))
+                File.Delete(fullfilename)
                 WriteLog("Creating dummy file " & fullfilename & ".")
             Else
-                File.Move(CType(fullfilename, String), CType(fullfilename + ".done", String))
+                File.Move(fullfilename, fullfilename + ".done")
                 WriteLog("Creating dummy file " & fullfilename & ".")
             End If
 
@@ -439,11 +439,11 @@ Module Subs
             checkforfailed()
         End If
 
-        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.xml")
+        For Each foundFile As String In Directory.GetFiles(Currentdir, "*.xml")
             WriteLog("Deleting " & foundFile & ".")
             System.IO.File.Delete(foundFile)
         Next
-        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.jpg")
+        For Each foundFile As String In Directory.GetFiles(Currentdir, "*.jpg")
             WriteLog("Deleting " & foundFile & ".")
             System.IO.File.Delete(foundFile)
         Next
@@ -457,7 +457,7 @@ Module Subs
         frmMovie.rtbOverview.Clear()
         frmMovie.pbartwork.Image = Nothing
         frmMovie.FileSystemWatcher1.EnableRaisingEvents = False
-        Dim fileext As Object = LCase(IO.Path.GetExtension(CType(fullfilename, String)))
+        Dim fileext As Object = LCase(IO.Path.GetExtension(fullfilename))
 
         If fullfilename = "" Then
 
@@ -476,20 +476,16 @@ Module Subs
             filename = filename + ".m4v"
         End If
 
-        Dim myXMLDoc As XmlDocument
         Dim chosenArray As New ArrayList
-        myXMLDoc = New XmlDocument
 
-        Dim myNode As XmlNode
         Dim result As String
         Dim i As Object = 0
 
-        Dim tmdb As Object = New Tmdb(CType(MOVIEAPIKEY, String))
+        Dim tmdb As Object = New Tmdb(MOVIEAPIKEY)
 
         If InStr(MovieName, "imdb[") Then
             Dim imdbid = Mid(MovieName, InStr(MovieName, "imdb["))
             imdbid = Replace(imdbid, "imdb[", "")
-            Dim output = imdbid.ToString.IndexOf("]")
             imdbid = Left(imdbid, imdbid.ToString.IndexOf("]"))
             result = JSONRequest("http://api.themoviedb.org/3/movie/" & imdbid & "?api_key=" & MOVIEAPIKEY & "&LANGUAGE=EN")
 
@@ -505,24 +501,20 @@ Module Subs
             graphicurl(0) = "http://image.tmdb.org/t/p/original" & movieinfo.poster_path
             i = 1
         Else
-            Dim searchresult As Object = tmdb.searchmovie(Mid(CType(MovieName, String), 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
+            Dim searchresult As Object = tmdb.searchmovie(Mid(MovieName, 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
 
             i = 0
-
-            Dim chosenArray2 As New ArrayList
-            chosenArray2 = CType(ParseJson("poster_path", result), ArrayList)
 
             i = 0
             Dim count As Object = 0
-            count = CType(searchresult.results, Object).Count
+            count = searchresult.results.Count
             Dim matches As Object = searchresult.results
 
             If count = 0 Or MovieName = "DVD VIDEO" Then
                 If MovieName = "" Then Exit Sub
                 filename = MovieName + ".m4v"
                 result = JSONRequest("http://api.themoviedb.org/3/search/movie?api_key=" & MOVIEAPIKEY & "&query=" & MovieName & "&language=en")
-                chosenArray2 = CType(ParseJson("poster_path", result), ArrayList)
-                chosenArray = CType(newparsejson(result), ArrayList)
+                chosenArray = newparsejson(result)
                 count = chosenArray.Count
                 matches = chosenArray
 
@@ -537,7 +529,6 @@ Module Subs
 
 
                 frmMovie.lbMovies.Items.Add(mname(i))
-                Dim posterfound As Object = False
                 Try
                     graphicurl(i) = "http://image.tmdb.org/t/p/original" & matches(i).poster_path
                 Catch ex As Exception
@@ -547,10 +538,10 @@ Module Subs
             Next
         End If
 
-        banner = CType((MovieName + ".jpg"), Object)
+        banner = MovieName + ".jpg"
 
         If i = 0 Then
-            filename = CType((MovieName + ".m4v"), Object)
+            filename = MovieName + ".m4v"
             filename = CheckAndClean(filename)
             Verified()
             ClearVariables()
@@ -569,11 +560,11 @@ Module Subs
         Dim sWebchar As String = "/,:,*,?,"",<,>,|"
         Dim WebArray() As String = Split(sWebchar, ",")
         Dim sWeb As String
-        Dim lLoop As Object
+        Dim lLoop As Integer
         sWeb = StringToCheck
 
         For lLoop = 0 To WebArray.Length - 1
-            sWeb = Replace(sWeb, WebArray(CType(lLoop, Integer)), "")
+            sWeb = Replace(sWeb, WebArray(lLoop), "")
         Next lLoop
 
         Return sWeb
@@ -620,16 +611,11 @@ Module Subs
         waittask.RunSynchronously()
         waittask.Wait()
 
-        Dim urlx As Object
         Dim xmls As Object
         Dim tmdb As Object
         Dim currentselection As Object
 
         currentselection = frmMovie.lbMovies.SelectedIndex
-
-        Dim myXMLDoc As XmlDocument
-
-        Dim cast As Object
 
         If currentselection >= 0 Then
 
@@ -637,16 +623,13 @@ Module Subs
             frmMovie.Enabled = True
             frmMovie.Focus()
 
-            myXMLDoc = New XmlDocument
-
             WriteLog("")
             WriteLog("Converting " & mname(currentselection) & ". This may take several hours.")
             WriteLog("")
 
             WriteLog("http://api.themoviedb.org/3/movie/" & id(currentselection) & "?api_key=" & "***" & "&language=en")
-            tmdb = New WatTmdb.V3.Tmdb(CType(MOVIEAPIKEY, String))
-            Dim movieinfo = tmdb.getmovieinfo(CType(id(currentselection), String))
-            urlx = CType(graphicurl(currentselection), Object)
+            tmdb = New WatTmdb.V3.Tmdb(MOVIEAPIKEY)
+            Dim movieinfo = tmdb.getmovieinfo(id(currentselection))
 
             Try
                 moviegenre = movieinfo.genres(0).name
@@ -655,17 +638,17 @@ Module Subs
             End Try
 
 
-            longoverview(currentselection) = CType(movieinfo.overview, Object)
-            overview(currentselection) = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), InStrRev(Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255), ".", -1))
+            longoverview(currentselection) = movieinfo.overview
+            overview(currentselection) = Left(Left(longoverview(currentselection), 255), InStrRev(Left(longoverview(currentselection), 255), ".", -1))
 
-            If overview(currentselection) = "" Then overview(currentselection) = Microsoft.VisualBasic.Left(CType(longoverview(currentselection), String), 255)
+            If overview(currentselection) = "" Then overview(currentselection) = Left(longoverview(currentselection), 255)
 
 
-            Dim releases = tmdb.getmoviereleases(CType(id(currentselection), String))
+            Dim releases = tmdb.getmoviereleases(id(currentselection))
 
             For Each country As Object In releases.countries
                 If country.iso_3166_1 = "US" Then
-                    rating(currentselection) = CType(country.certification, Object)
+                    rating(currentselection) = country.certification
                     Exit For
                 End If
             Next
@@ -674,11 +657,8 @@ Module Subs
 
             xmls = xmls & "<key>cast</key><array>"
 
-            Dim casts = tmdb.getmoviecast(CType(id(currentselection), String))
+            Dim casts = tmdb.getmoviecast(id(currentselection))
 
-            graphicurl(currentselection) = urlx
-
-            cast = False
             For Each castmember As Object In casts.cast
                 xmls = xmls & ("<dict><key>name</key><string>" + castmember.name + "</string></dict>")
             Next
@@ -742,8 +722,8 @@ Module Subs
                 Dim convertcmdline As Object = HBCmdLine
                 If InStr(cmdOutput, "Video: h264") = 0 And InStr(cmdOutput, "Video: x264") = 0 Then convertcmdline = Replace(HBCmdLine, "-c:v copy", "-c:v libx264", 1, -1, CompareMethod.Text)
 
-                If File.Exists(Replace(CType(fullfilename, String), Extension, ".en.srt")) Then
-                    RunExternal(Handbrakev, " -i " & Chr(34) & fullfilename & Chr(34) & " -i " & Chr(34) & Replace(CType(fullfilename, String), Extension, ".en.srt") & Chr(34) & convertcmdline & " -map 1 -c:s mov_text " & Chr(34) & filename & Chr(34))
+                If File.Exists(Replace(fullfilename, Extension, ".en.srt")) Then
+                    RunExternal(Handbrakev, " -i " & Chr(34) & fullfilename & Chr(34) & " -i " & Chr(34) & Replace(fullfilename, Extension, ".en.srt") & Chr(34) & convertcmdline & " -map 1 -c:s mov_text " & Chr(34) & filename & Chr(34))
                 Else
                     RunExternal(Handbrakev, (" -i " & Chr(34) & fullfilename & Chr(34) & convertcmdline & " " & Chr(34) & filename & Chr(34)))
                 End If
@@ -826,11 +806,11 @@ Module Subs
             checkforfailed()
         End If
 
-        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.xml")
+        For Each foundFile As String In Directory.GetFiles(Currentdir, "*.xml")
             WriteLog("Cleanup - Deleting " & foundFile & ".")
             System.IO.File.Delete(foundFile)
         Next
-        For Each foundFile As String In Directory.GetFiles(CType(Currentdir, String), "*.jpg")
+        For Each foundFile As String In Directory.GetFiles(Currentdir, "*.jpg")
             WriteLog("Cleanup - Deleting " & foundFile & ".")
             System.IO.File.Delete(foundFile)
         Next
@@ -862,7 +842,7 @@ Module Subs
     End Sub
 
     Public Sub handbrake()
-        Process.Start(CType(Handbrakev, String), ("-i """ & fullfilename & """ -o """ & Currentdir & filename & ".m4v""" & " --main-feature --preset=AppleTV"))
+        Process.Start(Handbrakev, ("-i """ & fullfilename & """ -o """ & Currentdir & filename & ".m4v""" & " --main-feature --preset=AppleTV"))
     End Sub
 
 
@@ -877,7 +857,7 @@ Module Subs
 
             Dim urls() As Object = {"http://www.google.com"}
             For Each Url2 As Object In urls
-                If Not IsConnectionAvailable(CType(Url2, String)) Then
+                If Not IsConnectionAvailable(Url2) Then
                     InternetAvailable = False
                     Exit For
                 End If
@@ -899,23 +879,23 @@ Module Subs
 
                     Dim discpos As Object
 
-                    Dim CurrentFile As Object
+                    Dim CurrentFile As Integer
                     For CurrentFile = 0 To allFiles.Count - 1
 
-                        Dim foundFile As New IO.FileInfo(CType(allFiles(CType(CurrentFile, Integer)), String))
+                        Dim foundFile As New IO.FileInfo(allFiles(CurrentFile))
 
 
-                        Extension = Path.GetExtension(CType(allFiles(CType(CurrentFile, Integer)), String))
+                        Extension = Path.GetExtension(allFiles(CurrentFile))
                         discpos = InStr(UCase(foundFile.DirectoryName), "VIDEO_TS")
                         If discpos = 0 Then discpos = InStr(foundFile.DirectoryName, "BDMV")
 
-                        If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(UCase(allFiles(CType(CurrentFile, Integer))), UCase(movetofolder)) = 0 And Not FileInUse(CType(allFiles(CType(CurrentFile, Integer)), String)) And InStr(Replace(CType(allFiles(CInt(CurrentFile)), String), watchfolder, ""), "fix.mkv", CompareMethod.Text) = 0 Then
-                            fullfilename = LCase(allFiles(CType(CurrentFile, Integer)))
-                            filename = Replace(CType(fullfilename, String), watchfolder, "", 1, -1, CompareMethod.Binary)
-                            WriteLog("Found " & CType(fullfilename, String) + ".")
+                        If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(UCase(allFiles(CurrentFile)), UCase(movetofolder)) = 0 And Not FileInUse(allFiles(CurrentFile)) And InStr(Replace(allFiles(CurrentFile), watchfolder, ""), "fix.mkv", CompareMethod.Text) = 0 Then
+                            fullfilename = LCase(allFiles(CurrentFile))
+                            filename = Replace(fullfilename, watchfolder, "", 1, -1, CompareMethod.Binary)
+                            WriteLog("Found " & fullfilename & ".")
 
                             Do While InStr(filename, "\") > 0
-                                filename = Mid(CType(filename, String), InStr(filename, "\") + 1, Len(filename))
+                                filename = Mid(filename, InStr(filename, "\") + 1, Len(filename))
                             Loop
 
                             workingfolder = tempfolder & "\"
@@ -939,12 +919,12 @@ Module Subs
                             Exit For
                         ElseIf discpos > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
                             filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
-                            filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
+                            filename = LCase(Replace(filename, "\BDMV\STREAM", ""))
                             fullfilename = LCase(foundFile.Directory.ToString)
 
-                            If InStr(allFiles(CInt(CurrentFile)), ".ripit") = 0 Then
+                            If InStr(allFiles(CurrentFile), ".ripit") = 0 Then
                                 Do While InStr(filename, "\") > 0
-                                    filename = LCase(Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename)))
+                                    filename = LCase(Mid(filename, InStr(filename, "\") + 1, Len(filename)))
                                 Loop
 
 
@@ -988,7 +968,7 @@ Module Subs
         Dim InternetAvailable As Boolean = True
         Dim urls() As Object = {"http://api.dvdxml.com/", "http://www.thetvdb.com", "http://api.themoviedb.org"}
         For Each Url2 As Object In urls
-            If Not IsConnectionAvailable(CType(Url2, String)) Then
+            If Not IsConnectionAvailable(Url2) Then
                 InternetAvailable = False
                 Exit For
             End If
@@ -1013,12 +993,12 @@ Module Subs
                 If (Extension = ".mkv" Or Extension = ".m4v" Or Extension = ".mp4" Or Extension = ".avi" Or Extension = ".ts") And foundFile.Length > 100 And InStr(upperpath, UCase(movetofolder)) = 0 And Not FileInUse(e.FullPath) Then
 
                     fullfilename = LCase(e.FullPath)
-                    filename = Replace(CType(fullfilename, String), watchfolder, "")
-                    WriteLog("Found " + CType(fullfilename, String) + ".")
+                    filename = Replace(fullfilename, watchfolder, "")
+                    WriteLog("Found " & fullfilename & ".")
 
 
                     Do While InStr(filename, "\") > 0
-                        filename = Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename))
+                        filename = Mid(filename, InStr(filename, "\") + 1, Len(filename))
                     Loop
 
                     workingfolder = tempfolder & "\"
@@ -1038,12 +1018,12 @@ Module Subs
 
                 ElseIf discpos > 0 And InStr(foundFile.DirectoryName, "done") = 0 Then
                     filename = Replace(Replace(foundFile.DirectoryName, "/", "\"), "\VIDEO_TS", "", 1, -1, CompareMethod.Text)
-                    filename = LCase(Replace(CType(filename, String), "\BDMV\STREAM", ""))
+                    filename = LCase(Replace(filename, "\BDMV\STREAM", ""))
                     fullfilename = LCase(foundFile.Directory.ToString)
 
                     If InStr(e.FullPath, ".ripit") = 0 Then
                         Do While InStr(filename, "\") > 0
-                            filename = LCase(Mid(CType(filename, String), InStr(CType(filename, String), "\") + 1, Len(filename)))
+                            filename = LCase(Mid(filename, InStr(filename, "\") + 1, Len(filename)))
                         Loop
 
                         WriteLog(filename & " is a DVD movie.")
@@ -1078,14 +1058,14 @@ Module Subs
 
         Dim objFSO As Object
         Dim objTextStream As Object
-        Dim objFile1 As New FileInfo(CType(sLogFile, String))
+        Dim objFile1 As New FileInfo(sLogFile)
         If objFile1.Directory.Exists = False Then
             System.IO.Directory.CreateDirectory(objFile1.Directory.FullName)
         End If
 
         objFSO = CreateObject("Scripting.FileSystemObject")
 
-        iLogSize = GetLogSize(CType(sLogFile, String))
+        iLogSize = GetLogSize(sLogFile)
 
         If iLogSize > MaxLogSize Then
             objFSO.CopyFile(sLogFile, sLogPath & (Now.Month.ToString) & (Now.Day.ToString) & (Now.Year.ToString) & ".log", True)
@@ -1224,7 +1204,7 @@ LogEnd:
 
         For Each s As Object In failedfiles
             Try
-                System.IO.File.Move(CType(s, String), Replace(CType(s, String), ".failed", ""))
+                System.IO.File.Move(s, Replace(s, ".failed", ""))
             Catch ex As Exception
                 WriteLog("Unable to rename " & s.ToString & ". " & ex.ToString)
             End Try
