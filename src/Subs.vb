@@ -304,10 +304,10 @@ Module Subs
 
 
         Dim result As String = JSONRequest("http://ax.itunes.apple.com/WebObjects/MZStoreServices.woa/wa/wsSearch?term=" & show & " " & season & "&entity=tvSeason&limit=1")
-        Dim poster = parsejson3("artworkUrl60", result)
+        Dim poster = FirstJsonValue("artworkUrl60", result)
         poster = Replace(poster, "60x60", "600x600", 1)
 
-        If poster = "Count" Or LCase(parsejson3("artistName", result)) <> LCase(Replace(show, " - ", "", 1)) Then
+        If poster = "Count" Or LCase(FirstJsonValue("artistName", result)) <> LCase(Replace(show, " - ", "", 1)) Then
             myXMLDoc.Load("Http://www.thetvdb.com/api/" & apikey & "/series/" & seriesID & "/banners.xml")
             Dim myNodeList4 = myXMLDoc.SelectNodes("Banners/Banner[Season=" & season & "]")
             For Each myNode4 As XmlNode In myNodeList4
@@ -514,7 +514,7 @@ Module Subs
                 If MovieName = "" Then Exit Sub
                 filename = MovieName + ".m4v"
                 result = JSONRequest("http://api.themoviedb.org/3/search/movie?api_key=" & MOVIEAPIKEY & "&query=" & MovieName & "&language=en")
-                chosenArray = newparsejson(result)
+                chosenArray = ParseMovieResults(result)
                 count = chosenArray.Count
                 matches = chosenArray
 
@@ -1408,7 +1408,7 @@ LogEnd:
     ''' The first value of key. An answer without the key, such as the empty search
     ''' {"resultCount":0,"results":[]}, gives "Count", which the caller reads as nothing found.
     ''' </summary>
-    Public Function parsejson3(ByVal key As String, ByVal json As String) As String
+    Public Function FirstJsonValue(ByVal key As String, ByVal json As String) As String
         Dim values As ArrayList = ParseJson(key, json)
         If values.Count = 0 Then Return "Count"
         Return values(0)
@@ -1430,7 +1430,7 @@ LogEnd:
     ''' <summary>
     ''' The results of a TMDb search answer as clsMovie items.
     ''' </summary>
-    Public Function newparsejson(ByVal json As String) As ArrayList
+    Public Function ParseMovieResults(ByVal json As String) As ArrayList
         Return New ArrayList(Newtonsoft.Json.Linq.JObject.Parse(json)("results").ToObject(Of List(Of clsMovie))())
     End Function
 

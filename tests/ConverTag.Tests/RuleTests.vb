@@ -77,8 +77,8 @@ Public Class RuleTests
 
     <Fact>
     Public Sub ItunesAnswer_WithNoArtworkReadsAsCount()
-        Assert.Equal("Count", parsejson3("artworkUrl60", "{""resultCount"":0,""results"":[]}"))
-        Assert.Equal("http://a1.example/60x60.jpg", parsejson3("artworkUrl60", "{""resultCount"":1,""results"":[{""artworkUrl60"":""http://a1.example/60x60.jpg""}]}"))
+        Assert.Equal("Count", FirstJsonValue("artworkUrl60", "{""resultCount"":0,""results"":[]}"))
+        Assert.Equal("http://a1.example/60x60.jpg", FirstJsonValue("artworkUrl60", "{""resultCount"":1,""results"":[{""artworkUrl60"":""http://a1.example/60x60.jpg""}]}"))
         Assert.Empty(ParseJson("poster_path", Nothing))
     End Sub
 
