@@ -459,10 +459,6 @@ Module Subs
         frmMovie.FileSystemWatcher1.EnableRaisingEvents = False
         Dim fileext As Object = LCase(IO.Path.GetExtension(fullfilename))
 
-        If fullfilename = "" Then
-
-        End If
-
         MovieName = Replace(filename, fileext, "")
         If MovieName = "" Then Exit Sub
 
@@ -743,9 +739,6 @@ Module Subs
                 newname = Replace(fullfilename, "stream", "done")
                 newname = Replace(newname, "video_ts", "DONE")
                 Directory.Move(fullfilename, newname)
-            ElseIf dvd = True And convertfirst = True Then
-
-
             End If
 
             If currentselection >= 0 Then

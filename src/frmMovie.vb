@@ -236,8 +236,6 @@ Public Class frmMovie
         stdError = p.StandardError.ReadToEnd
 
         If InStr(LCase(p.StartInfo.FileName), "handbrakecli") <> 0 Or InStr(LCase(p.StartInfo.FileName), "ffmpeg") <> 0 Then
-            Dim results
-            results = p.StandardError.ReadToEnd
             ' In VB, And binds tighter than Or. A run fails when it is ffmpeg with no "muxing" in
             ' its output, or when the output contains "mp4error", "read error" (case-insensitive)
             ' or "No title found." (case-sensitive).
@@ -247,18 +245,12 @@ Public Class frmMovie
                 success = True
             End If
 
-            Dim oFSO
-            oFSO = CreateObject("Scripting.FileSystemObject")
-
-            Dim outputlog
             ' Disc jobs log under sLogPath by movie name. File jobs log next to the source, so
             ' "C:\in\a.mkv" writes "C:\in\a.mkv.log".
             If dvd = True Then
-                outputlog = sLogPath & MovieName & ".log"
                 System.IO.File.WriteAllText(sLogPath & MovieName & ".log", stdError)
             Else
                 System.IO.File.WriteAllText(fullfilename & ".log", stdError)
-                outputlog = fullfilename & ".log"
             End If
 
 
