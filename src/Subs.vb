@@ -482,7 +482,7 @@ Module Subs
         If InStr(MovieName, "imdb[") Then
             Dim imdbid = Mid(MovieName, InStr(MovieName, "imdb["))
             imdbid = Replace(imdbid, "imdb[", "")
-            imdbid = Left(imdbid, imdbid.ToString.IndexOf("]"))
+            imdbid = Left(imdbid, imdbid.IndexOf("]"))
             result = JSONRequest("http://api.themoviedb.org/3/movie/" & imdbid & "?api_key=" & MOVIEAPIKEY & "&LANGUAGE=EN")
 
 
@@ -498,8 +498,6 @@ Module Subs
             i = 1
         Else
             Dim searchresult As Object = tmdb.searchmovie(Mid(MovieName, 1, Len(MovieName) - 4) & "&year=" & Mid(MovieName, Len(MovieName) - 3, 4), 1)
-
-            i = 0
 
             i = 0
             Dim count As Object = 0
